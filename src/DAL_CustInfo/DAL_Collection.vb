@@ -1,0 +1,203 @@
+Imports System.Data.DataSet
+Imports System.Configuration.ConfigurationManager
+Imports THEMEPROCBS.DAL_THEMEPROCBS
+Imports THEMEPROCBSFRW.FRW.TTXMLMessage
+Imports THEMEPROCBS.THEMEPROCBSGEN
+Imports THEMEPROCBSFRW.FRW.CBS_Config
+Imports TTDataAccess.FRW.TTDataAccess
+Imports THEMEPROCBSFRW.FRW.TTDeveloper
+Imports THEMEPROCBS.BRValidation
+Imports System.Data.OleDb
+Imports System.Data.SqlClient
+Imports System.Data.Common
+Namespace DAL_CustInfo
+    ''' <summary>
+    ''' Loads loan collection rows from an Excel sheet into Lon_tCollDet.
+    ''' </summary>
+    Public Class DAL_Collection
+        Inherits MarshalByRefObject
+
+#Region "Class Level Variable Declaration Part Begin.."
+        Dim P_CnStr As String
+        Dim P_strType As String
+        Dim p_Result As Integer
+        Dim dataread As SqlDataReader
+        Dim intResult As Integer
+
+        Dim StrRet(2) As String
+        Dim StrLclRet(2) As String
+        Dim intRet As Integer
+        Dim DSObj As DataSet
+        Dim colParam As Collection
+        Dim colparamName As Collection
+        Dim cnSQL As New SqlConnection
+        Dim Coln As Collection()
+        Dim DS As New DataSet
+        Private _ScrXmlSchema As String
+        Private _ScrXmlCaption As String
+
+        Dim strerrmsg As String = "<ERRMSG></ERRMSG>"
+
+        Dim objBConfg As New CBS_Config
+        Dim objXMLMsg As New clsXMLMessage
+        Dim objTheDll As New StrManip
+        Dim objdb As New DataAccess
+        Dim objDATxn As New DAComCon
+        Dim objbr As New ClsBRValidation
+        Dim objBnkSysGen As New clsTHEMEPROCBSGEN
+        Dim ObjDb1 As New DAComCon
+        Dim strConn As String
+        Dim datast As DataSet
+        Dim objTxn As New DAComCon
+
+        ''' <summary>
+        ''' Replaces the objdb made at declaration with a new DataAccess set to the configured
+        ''' database type. CInt throws on a non-numeric type, and the error is rethrown.
+        ''' </summary>
+        Public Function FnInitComp()
+            'Purpose : Initialization of Component Level Variable
+
+            Try
+                P_CnStr = objBConfg.GetCnStr
+                P_strType = objBConfg.GetDBType
+
+                objdb = New DataAccess
+                objdb.propDBType = CInt(P_strType)
+
+            Catch ex As Exception
+                Throw
+
+            Finally
+
+            End Try
+        End Function
+#End Region
+
+#Region "Regn details upload"
+        ''' <summary>
+        ''' Element 0 of the result is "-1" once the bulk copy has run and "0" when filepath is
+        ''' empty. StrLclRet is a class field, so each call sets only element 0.
+        ''' </summary>
+        Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal filename As String) As String()
+            Try
+                Dim connstr As New OleDbConnection
+                If filepath <> "" Then
+
+                    Dim tempcollNode As New Collection
+                    Dim params As New Collection
+                    Dim strTemp As String
+                    Dim cmdcheck As OleDbCommand
+                    Dim dscheck As New DataSet
+                    Dim stractid As String
+                    Dim strmnuid As String
+                    Dim strdate As String
+                    Dim uname As String
+                    Dim unameuser As String
+                    Dim stuff As String
+
+                    ' Parsing fills Coln and DS, and the user, menu and time values below are read
+                    ' from Coln.
+                    objXMLMsg.FuncGetXMLString(strXml, Coln, DS, strerrmsg)
+                    strXml = objXMLMsg.FuncSetXMLString(Coln, DS, strerrmsg)
+                    uname = objBnkSysGen.FnRtnEntColValue(Coln, "evUsrId")
+                    stractid = objBnkSysGen.FnRtnEntColValue(Coln, "evMnuId")
+                    strdate = objBnkSysGen.FnRtnEntColValue(Coln, "evDateTime")
+                    ' The three values are joined with no separator, so "U1", "M2" and "T3" give
+                    ' "U1M2T3". This string is passed to FuncCreateConnection with the connection
+                    ' string.
+                    unameuser = uname & stractid & strdate
+
+                    strConn = objBConfg.GetCnStr
+                    objDATxn.FuncCreateConnection(unameuser, strConn)
+
+                    ' A flag of "1" opens the file with Jet as Excel 8.0 (.xls). Any other value
+                    ' uses ACE as Excel 12.0 (.xlsx). Both read the first row as column headers.
+                    If flag = "1" Then
+                        connstr = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filepath & ";Extended Properties=""Excel 8.0;IMEX=2""")
+                    Else
+                        connstr = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & filepath & ";Extended Properties=""Excel 12.0;HDR=Yes;IMEX=2""")
+
+                    End If
+                    connstr.Open()
+
+                    ' AcctID, FromDt, ToDt and Status must be header cells in Sheet1, or the query
+                    ' fails.
+                    strTemp = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID]<>Null OR [FromDt]<>Null OR [ToDt]<>Null or [Status]<>Null"
+                    cmdcheck = New OleDbCommand(strTemp, connstr)
+                    Dim dataread As DbDataReader = cmdcheck.ExecuteReader()
+                    Try
+                        Dim strsql As String = ObjDb1.FuncGetConnString()
+
+                        ' Only the four mapped columns are written, even though the reader returns
+                        ' every sheet column. Each mapped name must exist in the reader and in
+                        ' Lon_tCollDet, or WriteToServer throws.
+                        Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(strsql, SqlBulkCopyOptions.KeepIdentity)
+                            bulkCopy.ColumnMappings.Add("AcctID", "AcctID")
+                            bulkCopy.ColumnMappings.Add("FromDt", "FromDt")
+                            bulkCopy.ColumnMappings.Add("ToDt", "ToDt")
+                            bulkCopy.ColumnMappings.Add("Status", "Status")
+
+                            bulkCopy.DestinationTableName = "Lon_tCollDet"
+                            Try
+                                bulkCopy.WriteToServer(dataread)
+                                dataread.Close()
+                                ' -1 marks a finished copy, and the check below reads it as
+                                ' success.
+                                p_Result = -1
+
+                            Catch ex As Exception
+                                MsgBox(ex.ToString)
+                            End Try
+
+                        End Using
+
+
+                    Finally
+                        ' On success the reader is already closed. Disposing here also releases it
+                        ' when the copy or the connection string lookup throws.
+                        If dataread IsNot Nothing Then
+                            DirectCast(dataread, IDisposable).Dispose()
+                        End If
+                    End Try
+
+
+                    connstr.Close()
+
+                    ' Only -1 or a positive value gives "-1". Any other value gives "0".
+                    If (p_Result >= 1) Or (p_Result = -1) Then
+                        StrLclRet(0) = -1
+                    Else
+                        StrLclRet(0) = 0
+                        intResult = 0
+                    End If
+                    Return StrLclRet
+                Else
+                    StrLclRet(0) = 0
+                    Return StrLclRet
+                End If
+            Catch
+                Throw
+            Finally
+
+            End Try
+        End Function
+#End Region
+
+        Public Property ScrXmlSchema() As String
+            Get
+                Return _ScrXmlSchema
+            End Get
+            Set(ByVal value As String)
+                _ScrXmlSchema = value
+            End Set
+        End Property
+        Public Property ScrXmlCaption() As String
+            Get
+                Return _ScrXmlCaption
+            End Get
+            Set(ByVal value As String)
+                _ScrXmlCaption = value
+            End Set
+        End Property
+    End Class
+End Namespace

@@ -1,0 +1,342 @@
+Imports System.Data.SqlClient
+Imports System.Data.OleDb
+Imports WELNONOFRW.FRW.TTDeveloper
+Imports WELNONOFRW.FRW.TTSeqCreator
+Imports WELNONOFRW.FRW.TTErrorHandler
+Imports TTDataAccess.FRW.TTDataAccess
+Imports WELNONO.DAL_WELNONO
+Imports WELNONO.WELNONOGEN
+Imports WELNONO.BRValidation
+Imports WELNONOFRW
+Imports WELNONOFRW.FRW.TTXMLMessage
+
+Namespace DAL_CustInfo
+''' <summary>
+''' Runs pay, leave and customer stored procedures and returns their results as XML, mostly inside
+''' small status arrays.
+''' </summary>
+Public Class clsDAL_LeaveCalculation
+
+    ''' <summary>
+    ''' Takes no procedure parameters and returns the whole result set as XML, with no status array.
+    ''' </summary>
+    Public Function Fn_CUS_sConstIndividual(ByVal uniqueid As String) As String
+        Try
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "CUS_sConstIndividual")
+            StrRetValue = ObjTTdll.FnDSToXML(DSobj)
+            Return StrRetValue
+        Catch exp As Exception
+            Throw
+        Finally
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Working state such as the parameter collection, result set and return array lives in fields
+    ''' shared by every method, so calls on one instance must not overlap.
+    ''' </summary>
+    Dim objTDll As New StrManip
+    Dim P_strType As String
+    Dim P_cnStr As String
+    Dim ObjWELNONO As New DAL_WELNONO.clsWELNONO
+    Dim cnSQL As New SqlConnection
+    Dim cnOLE As New OleDbConnection
+    Dim objErr As New ErrorHandler
+    Dim drSqlRead As SqlDataReader
+    Dim droleRead As OleDbDataReader
+    Dim objTxn As New TTDataAccess.FRW.TTDataAccess.DAComCon
+    Private DSobj As DataSet
+    Private colResult() As Collection
+    Private _ScrXmlSchema As String
+    Private ObjTTdll As New StrManip
+    Private StrRetValue As String
+    Private colnEntVar() As Collection
+    Private Result As Integer
+    Private strerrmsg As String
+    Dim objxml As New clsXMLMessage
+    Dim StrLclRet(2) As String
+    Dim StrLclRtn(2) As String
+    Dim intResult As Integer
+    Dim dsup As New DataSet
+    Dim strscreen As String
+    Dim strCrtdBy As String
+    Dim strTblName As String
+    Dim strxmlstring As String
+    Dim objWELNONOGEN As New clsWELNONOGEN
+    Dim dss As DataSet
+    Dim dsby As DataSet
+    Dim objdss As DataSet
+    Dim colParam As Collection
+    Dim colparamname As Collection
+    Dim ds As New DataSet
+    Dim objseq As New DAComCon_SeqCreator
+    Dim strlang As String
+    Dim StrRet(2) As String
+    Dim mode As String
+    Dim objBr As New ClsBRValidation
+    Dim strCrtdDtTime As String
+    Private _ScrXmlCaption As String
+
+    ''' <summary>
+    ''' Element 0 is "-1" when the first table has rows, and element 1 then holds the XML; otherwise
+    ''' element 0 is "0". Element 2 is never set.
+    ''' </summary>
+    Public Function FnCheckSSLDmd(ByVal uniqueid As String, ByVal Month As String, ByVal Year As String) As String()
+        Dim errStatus(2) As String
+        Try
+            ' A new collection on each call keeps out earlier parameters. The values are passed in
+            ' the order they are added.
+            colParam = New Collection
+            colParam.Add(Month)
+            colParam.Add(Year)
+            DSobj = New DataSet
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sChkPaySSLDmd", colParam)
+            If DSobj.Tables.Count > 0 Then
+                If DSobj.Tables(0).Rows.Count > 0 Then
+                    errStatus(0) = "-1"
+                    errStatus(1) = objTDll.FnDSToXML(DSobj)
+                Else
+                    errStatus(0) = "0"
+                End If
+            Else
+                errStatus(0) = "0"
+            End If
+            Return errStatus
+        Catch Exp As Exception
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Uses the same status convention as FnCheckSSLDmd.
+    ''' </summary>
+    Public Function FnFetchPayProc(ByVal uniqueid As String, ByVal Empno As String, ByVal Yr As String, ByVal Month As String) As String()
+        Dim errStatus(2) As String
+        Try
+            colParam = New Collection
+            colParam.Add(Empno)
+            colParam.Add(Yr)
+            colParam.Add(Month)
+            DSobj = New DataSet
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sGetPay", colParam)
+            If DSobj.Tables.Count > 0 Then
+                If DSobj.Tables(0).Rows.Count > 0 Then
+                    errStatus(0) = "-1"
+                    errStatus(1) = objTDll.FnDSToXML(DSobj)
+                Else
+                    errStatus(0) = "0"
+                End If
+            Else
+                errStatus(0) = "0"
+            End If
+            Return errStatus
+        Catch Exp As Exception
+            Throw
+        End Try
+    End Function
+
+
+    ''' <summary>
+    ''' Uses the same "-1"/"0" convention. The year is an Integer here but a String in
+    ''' FnFetchPayProc.
+    ''' </summary>
+    Public Function FnCheckPayProc(ByVal uniqueid As String, ByVal Month As String, ByVal Yr As Integer) As String()
+        Dim errStatus(2) As String
+        Try
+            colParam = New Collection
+            colParam.Add(Month)
+            colParam.Add(Yr)
+            DSobj = New DataSet
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "Emp_sChkLevDetl", colParam)
+            If DSobj.Tables.Count > 0 Then
+                If DSobj.Tables(0).Rows.Count > 0 Then
+                    errStatus(0) = "-1"
+                    errStatus(1) = objTDll.FnDSToXML(DSobj)
+                Else
+                    errStatus(0) = "0"
+                End If
+            Else
+                errStatus(0) = "0"
+            End If
+            Return errStatus
+        Catch Exp As Exception
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Runs the leave balance procedure first, then Emp_sChkLevDetl with month and year. Status and
+    ''' XML come only from that second call.
+    ''' </summary>
+    Public Function FnExecPayProc(ByVal uniqueid As String, ByVal BranchID As String, ByVal Month As String, ByVal Yr As Integer, ByVal LevType As String) As String()
+        Dim errStatus(2) As String
+        Try
+            colParam = New Collection
+            ' A separate collection is needed because colParam still holds the four balance
+            ' parameters.
+            Dim colParam1 As Collection = New Collection
+            colParam.Add(BranchID)
+            colParam.Add(Month)
+            colParam.Add(Yr)
+            colParam.Add(LevType)
+            DSobj = New DataSet
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "Emp_sLvBalnDetl", colParam)
+
+            Dim DSobj1 As New DataSet
+            colParam1.Add(Month)
+            colParam1.Add(Yr)
+            DSobj1 = objTxn.FuncSPRtnDS(uniqueid, "Emp_sChkLevDetl", colParam1)
+            If DSobj1.Tables.Count > 0 Then
+                If DSobj1.Tables(0).Rows.Count > 0 Then
+                    errStatus(0) = "-1"
+                    errStatus(1) = objTDll.FnDSToXML(DSobj1)
+                Else
+                    errStatus(0) = "0"
+                End If
+            Else
+                errStatus(0) = "0"
+            End If
+            Return errStatus
+        Catch Exp As Exception
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The codes are the reverse of the other lookups: "0" means a checksum row was found and
+    ''' element 1 holds its XML, and "-1" means none.
+    ''' </summary>
+    Public Function FuncCUS_sSelCheckSum(ByVal uniqueid As String, ByVal StrCheckSum As String, ByVal cusid As String) As String()
+        Try
+            Dim errstatus(2) As String
+            colParam = New Collection
+            colParam.Add(StrCheckSum)
+            colParam.Add(cusid)
+            DSobj = New DataSet
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "CUS_sSelCheckSum", colParam)
+            If DSobj.Tables.Count > 0 Then
+                If DSobj.Tables(0).Rows.Count > 0 Then
+                    errstatus(0) = "0"
+                    errstatus(1) = ObjTTdll.FnDSToXML(DSobj)
+                Else
+                    errstatus(0) = "-1"
+                End If
+            Else
+                errstatus(0) = "-1"
+            End If
+            Return errstatus
+        Catch exp As Exception
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' AllowOverride goes through CBool, so any text other than "True", "False" or a number throws
+    ''' InvalidCastException. The parsed XML must yield at least one table.
+    ''' </summary>
+    Public Function FnCheckChildApprvl(ByVal struniqueid As String, ByVal strXML As String, _
+                                        ByVal AllowOverride As String, Optional ByVal ScrXmlCaption As String = "") As String()
+        Try
+
+            objxml.FuncGetXMLString(strXML, colnEntVar, ds, strerrmsg, "")
+            strTblName = ds.Tables(0).TableName
+            strscreen = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evMnuId")
+            mode = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evOprtnTag")
+            strlang = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrBrwLang")
+            strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
+            strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
+            strxmlstring = ObjTTdll.FnDSToXML(ds)
+            ' Turns escaped angle brackets back into raw characters before validation. This also
+            ' unescapes any bracket that was escaped inside a value.
+            strxmlstring = Replace(strxmlstring, "&gt;", ">")
+            strxmlstring = Replace(strxmlstring, "&lt;", "<")
+            StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
+            Return StrLclRet
+        Catch exp As Exception
+            Throw
+        End Try
+    End Function
+
+    Public Property ScrXmlSchema() As String
+        Get
+            Return _ScrXmlSchema
+        End Get
+        Set(ByVal value As String)
+            _ScrXmlSchema = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Returns the shared StrLclRet array, so a later call changes values a caller already holds.
+    ''' Read element 1 only when element 0 is "-1".
+    ''' </summary>
+    Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+
+        Try
+            DSobj = New DataSet
+            colParam = New Collection
+            colParam.Add(strBrID)
+            DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
+            If DSobj.Tables.Count <> 0 Then
+                If DSobj.Tables(0).Rows.Count <> 0 Then
+                    StrLclRet(0) = "-1"
+                    StrLclRet(1) = ObjTTdll.FnDSToXML(DSobj)
+                    Return StrLclRet
+                Else
+                    StrLclRet(0) = "0"
+                    Return StrLclRet
+                End If
+            Else
+                StrLclRet(0) = "0"
+                Return StrLclRet
+            End If
+        Catch exp As Exception
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Creates the sequence named by strPurpose on first use. Element 1 gets the current value only
+    ''' when CusID differs from it.
+    ''' </summary>
+    Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Try
+            With objseq
+                Dim strCurValue As String = .GetCurrentValue(struniqueid, strPurpose, "")
+
+                If strCurValue = "" Then 'No Sequence Created yet, create it!
+                    'Sequence Name itself is the Key for fetching 
+                    'the Sequence Number hence no need to pass Key.
+                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
+                End If
+
+                Dim strNewSeq As String = .GetNextValue(struniqueid, strPurpose, "")
+                ' On a just-created sequence strCurValue is "", so only an empty CusID takes this
+                ' branch.
+                If CusID = strCurValue Then 'compare Transaction No and Current sequence number
+                    .SetNextValue(struniqueid, strCurValue, strPurpose, "", "")
+                Else
+                    .SetNextValue(struniqueid, strNewSeq, strPurpose, "", "")
+                    StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")
+                    Return StrLclRet
+                End If
+            End With
+        Catch exp As Exception
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Needs table 0 with at least one row. Adding a column name that already exists throws
+    ''' DuplicateNameException.
+    ''' </summary>
+    Private Function FnAssignToDS(ByRef DSet As DataSet, ByVal ItmName As String, ByVal ItmVal As String)
+        Try
+            DSet.Tables(0).Columns.Add(ItmName, Type.GetType("System.String"))
+            DSet.Tables(0).Rows(0).Item(ItmName) = ItmVal.ToString
+        Catch exp As Exception
+            Throw
+        End Try
+    End Function
+End Class
+End Namespace
