@@ -225,7 +225,7 @@ Public Class clsDAL_MedBenefit
                 ' treats Nothing as "". The sequence for strPurpose is then initialised before its
                 ' first use.
                 If SCurVal = "" Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, CShort(1), CShort(1), CShort("100000"))
+                    .InitializeSeqProperties(struniqueid, strPurpose, CShort(1), CShort(1), "100000")
                 End If
 
                 ' Fetched before the comparison, so it is read on every call, whichever branch
@@ -463,7 +463,7 @@ Public Class clsDAL_MonBenefit
                 Dim SCurVal = .GetCurrentValue(struniqueid, strPurpose)
 
                 If SCurVal = "" Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, CShort(1), CShort(1), CShort("100000"))
+                    .InitializeSeqProperties(struniqueid, strPurpose, CShort(1), CShort(1), "100000")
                 End If
 
                 Dim strnewCurval = .GetNextValue(struniqueid, strPurpose)

@@ -156,7 +156,7 @@ Public Class clsDAL_TransactionEntry
             With objseq
                 Dim strCurrVal As String = .GetCurrentValue(struniqueid, strPurpose, "")
                 If (strCurrVal = "") Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, CShort("100000"), "", "", "", "", "", 0, 0)
+                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 ' The next value is fetched before the comparison, so both branches below write
                 ' the sequence back.
