@@ -148,3 +148,40 @@ CREATE TABLE CUS_tImgUploadPath (UploadPath VARCHAR(260) NOT NULL)//
 CREATE PROCEDURE CUS_sGetImgUploadPath() SELECT UploadPath FROM CUS_tImgUploadPath//
 
 DELIMITER ;
+
+-- ---------------------------------------------------------------------------------------
+-- Excel uploads: the tables that the workbooks' rows are bulk-copied into
+-- ---------------------------------------------------------------------------------------
+DELIMITER //
+CREATE TABLE Lon_tCollDet (
+    AcctID VARCHAR(30),
+    FromDt DATE,
+    ToDt DATE,
+    Status VARCHAR(30)
+)//
+CREATE TABLE LON_tEcsAdvData (
+    Consumercode VARCHAR(30),
+    Branch VARCHAR(50),
+    Name VARCHAR(100),
+    Amt DECIMAL(18,2),
+    Status VARCHAR(30)
+)//
+CREATE TABLE LON_tNachUmnrnoDiff (
+    SLNo INT,
+    ConsumerReferenceNumber VARCHAR(50),
+    AccountHolderName VARCHAR(100),
+    UMNRno VARCHAR(50),
+    MandateStatus VARCHAR(30)
+)//
+CREATE TABLE Lon_tCersaiUpload (
+    AcctID VARCHAR(30),
+    SecID VARCHAR(30),
+    PropID VARCHAR(30),
+    CrtdBy VARCHAR(30),
+    CrtdDt VARCHAR(30),
+    BusnsDt DATE
+)//
+-- The uploaded CERSAI rows that are staged for tagging.
+CREATE PROCEDURE Lon_sTaging()
+    SELECT AcctID, SecID, PropID, CrtdBy, CrtdDt, BusnsDt FROM Lon_tCersaiUpload ORDER BY AcctID//
+DELIMITER ;

@@ -103,7 +103,7 @@ Public Class DAL_AcctEnq
                 cn.Open()
                 ' Only Sheet1 is read. Its header row must name AcctID, FromDt, ToDt and Status to
                 ' match the mappings below.
-                strCommand = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID]<>Null OR [FromDt]<>Null OR [ToDt]<>Null or [Status]<>Null"
+                strCommand = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID] Is Not Null OR [FromDt] Is Not Null OR [ToDt] Is Not Null or [Status] Is Not Null"
 
                 Dim dbCommand As OleDbCommand = New OleDb.OleDbCommand(strCommand, cn)
                 Dim dbReader As DbDataReader = dbCommand.ExecuteReader()

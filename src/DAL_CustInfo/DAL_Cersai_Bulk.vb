@@ -125,7 +125,7 @@ Inherits MarshalByRefObject
                 con.Open()
                 ' Single quotes are doubled so the user, date and business date stay inside their
                 ' string literals. Every row read from Sheet1 carries these three values.
-                strquery = "SELECT *,'" & Replace(strUserId, "'", "''") & "' As CrtdBy ,'" & Replace(strCrdDt, "'", "''") & "' as CrtdDt,'" & Replace(strBusnDt, "'", "''") & "' as BusnsDt from [Sheet1$] where  [AcctID]<>Null OR[SecID]<>Null OR[PropID]"
+                strquery = "SELECT *,'" & Replace(strUserId, "'", "''") & "' As CrtdBy ,'" & Replace(strCrdDt, "'", "''") & "' as CrtdDt,'" & Replace(strBusnDt, "'", "''") & "' as BusnsDt from [Sheet1$] where  [AcctID] Is Not Null OR[SecID] Is Not Null OR[PropID] Is Not Null"
                 Dim cmd As New OleDbCommand(strquery, con)
                 dreader = cmd.ExecuteReader
 

@@ -122,7 +122,7 @@ Namespace DAL_CustInfo
 
                     ' The bracketed names must match the header cells in Sheet1, or the query
                     ' fails.
-                    strTemp = "Select [AcctID],[SecID],[PropID] from [Sheet1$] where  [AcctID]<>Null OR[SecID]<>Null OR[PropID]"
+                    strTemp = "Select [AcctID],[SecID],[PropID] from [Sheet1$] where  [AcctID] Is Not Null OR[SecID] Is Not Null OR[PropID] Is Not Null"
                     cmdcheck = New OleDbCommand(strTemp, connstr)
                     Dim dataread As DbDataReader = cmdcheck.ExecuteReader()
                     Try

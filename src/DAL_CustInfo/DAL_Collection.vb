@@ -122,7 +122,7 @@ Namespace DAL_CustInfo
 
                     ' AcctID, FromDt, ToDt and Status must be header cells in Sheet1, or the query
                     ' fails.
-                    strTemp = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID]<>Null OR [FromDt]<>Null OR [ToDt]<>Null or [Status]<>Null"
+                    strTemp = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID] Is Not Null OR [FromDt] Is Not Null OR [ToDt] Is Not Null or [Status] Is Not Null"
                     cmdcheck = New OleDbCommand(strTemp, connstr)
                     Dim dataread As DbDataReader = cmdcheck.ExecuteReader()
                     Try

@@ -108,7 +108,7 @@ Public Class DAL_ECSAvd
                 cn.Open()
                 ' Only Sheet1 is read. Its header row must name Amount, Consumercode, Branch,
                 ' CustomerName and Status, because the mappings below refer to them by name.
-                strCommand = "SELECT *,[Status]   FROM [Sheet1$]  where [Amount]<>Null OR  [Consumercode]<>Null OR [Branch]<>Null OR [CustomerName]<>Null or [Status]<>Null"
+                strCommand = "SELECT *,[Status]   FROM [Sheet1$]  where [Amount] Is Not Null OR  [Consumercode] Is Not Null OR [Branch] Is Not Null OR [CustomerName] Is Not Null or [Status] Is Not Null"
 
                 Dim dbCommand As OleDbCommand = New OleDb.OleDbCommand(strCommand, cn)
                 Dim dbReader As DbDataReader = dbCommand.ExecuteReader()

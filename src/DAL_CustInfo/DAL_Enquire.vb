@@ -90,7 +90,7 @@ Public Class DAL_Enquire
                 Dim strQuery As String
                 ' The sheet must be named Sheet1, and its header row must carry the column names
                 ' mapped below, or the query or the mapping fails.
-                strQuery = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID]<>Null OR [FromDt]<>Null OR [ToDt]<>Null or [Status]<>Null"
+                strQuery = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID] Is Not Null OR [FromDt] Is Not Null OR [ToDt] Is Not Null or [Status] Is Not Null"
                 Dim excelCommand = New OleDbCommand(strQuery, cnExcel)
                 Dim dataRead As Common.DbDataReader = excelCommand.ExecuteReader()
                 Try

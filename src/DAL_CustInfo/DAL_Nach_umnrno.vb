@@ -120,7 +120,7 @@ Namespace DAL_CustInfo
 
                     ' The sheet must be named Sheet1, and its header row must carry these exact
                     ' names, because the same names are used in the mappings below.
-                    strQuery = "Select [SLNo],[ConsumerReferenceNumber],[AccountHolderName],[UMNRno],[MandateStatus]  from [Sheet1$] where [ConsumerReferenceNumber]<>Null OR  [AccountHolderName]<>Null OR [UMNRno]<>Null OR [MandateStatus]<>Null"
+                    strQuery = "Select [SLNo],[ConsumerReferenceNumber],[AccountHolderName],[UMNRno],[MandateStatus]  from [Sheet1$] where [ConsumerReferenceNumber] Is Not Null OR  [AccountHolderName] Is Not Null OR [UMNRno] Is Not Null OR [MandateStatus] Is Not Null"
 
                     OleDbCommand = New OleDb.OleDbCommand(strQuery, OleDbConnect)
                     Using dr As Common.DbDataReader = OleDbCommand.ExecuteReader

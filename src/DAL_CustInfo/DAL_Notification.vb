@@ -114,7 +114,7 @@ Namespace DAL_CustInfo
                     ' The sheet must be named Sheet1 and headed in its first row. Only AcctID,
                     ' FromDt, ToDt and Status are mapped below, so any other sheet columns are
                     ' read but not written.
-                    strQuery = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID]<>Null OR [FromDt]<>Null OR [ToDt]<>Null or [Status]<>Null"
+                    strQuery = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID] Is Not Null OR [FromDt] Is Not Null OR [ToDt] Is Not Null or [Status] Is Not Null"
                     OleDbCommand = New OleDb.OleDbCommand(strQuery, OleDbConnect)
                     Using dr As Common.DbDataReader = OleDbCommand.ExecuteReader
                         Dim connStr As String = ObjDb1.FuncGetConnString()
