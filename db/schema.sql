@@ -185,3 +185,52 @@ CREATE TABLE Lon_tCersaiUpload (
 CREATE PROCEDURE Lon_sTaging()
     SELECT AcctID, SecID, PropID, CrtdBy, CrtdDt, BusnsDt FROM Lon_tCersaiUpload ORDER BY AcctID//
 DELIMITER ;
+
+-- ---------------------------------------------------------------------------------------
+-- Customer relatives, lien and director checks; loan master checks
+-- ---------------------------------------------------------------------------------------
+DELIMITER //
+CREATE PROCEDURE CUS_sCOMHasRelatives(IN p_MemberNo VARCHAR(20))
+    SELECT CusID, DepName, Relation FROM CUS_tDependentDetl WHERE CusID = p_MemberNo//
+
+CREATE TABLE CUS_tLienDetl (
+    MemberNo VARCHAR(20) PRIMARY KEY,
+    MarkedOn DATETIME NOT NULL
+)//
+CREATE PROCEDURE CUS_sCOMIsMemHasLienMarked(IN p_MemberNo VARCHAR(20))
+    SELECT MemberNo, MarkedOn FROM CUS_tLienDetl WHERE MemberNo = p_MemberNo//
+-- Marks a lien on a member (a customer) and returns it; no rows for an unknown member.
+CREATE PROCEDURE CUS_sCOMSetLienDetl(IN p_MemberNo VARCHAR(20))
+BEGIN
+    INSERT IGNORE INTO CUS_tLienDetl (MemberNo, MarkedOn)
+        SELECT DISTINCT CusID, NOW() FROM CUS_tCusMst WHERE CusID = p_MemberNo;
+    SELECT MemberNo, MarkedOn FROM CUS_tLienDetl WHERE MemberNo = p_MemberNo;
+END//
+-- Returns the lien that it clears; no rows when there was none.
+CREATE PROCEDURE CUS_sCOMClearLienDetl(IN p_MemberNo VARCHAR(20))
+BEGIN
+    SELECT MemberNo, MarkedOn FROM CUS_tLienDetl WHERE MemberNo = p_MemberNo;
+    DELETE FROM CUS_tLienDetl WHERE MemberNo = p_MemberNo;
+END//
+
+CREATE TABLE CUS_tDirector (
+    CompanyCusID VARCHAR(20) NOT NULL,
+    DirectorCusID VARCHAR(20) NOT NULL,
+    PRIMARY KEY (CompanyCusID, DirectorCusID)
+)//
+CREATE PROCEDURE CUS_sCOMIsDirector(IN p_MemberNo VARCHAR(20))
+    SELECT CompanyCusID, DirectorCusID FROM CUS_tDirector WHERE DirectorCusID = p_MemberNo//
+
+-- strBRXML names the branch as <BrID>; Result is -1 when it exists, else 0.
+CREATE PROCEDURE SAM_sChkBrid(IN p_strXML TEXT)
+    SELECT IF(EXISTS (SELECT 1 FROM SAM_tBranch WHERE BrID = ExtractValue(p_strXML, '//BrID')), -1, 0) AS Result//
+
+CREATE TABLE LON_tDSAgent (
+    DSAID VARCHAR(20) PRIMARY KEY,
+    DSAName VARCHAR(100) NOT NULL,
+    BrID VARCHAR(20) NOT NULL
+)//
+-- strBRXML names the agent as <DSAID>; the agents found under it.
+CREATE PROCEDURE SAM_sDSAChkExists(IN p_strXML TEXT)
+    SELECT DSAID, DSAName, BrID FROM LON_tDSAgent WHERE DSAID = ExtractValue(p_strXML, '//DSAID')//
+DELIMITER ;

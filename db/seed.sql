@@ -15,3 +15,6 @@ INSERT INTO CUS_tPrefInvestments VALUES ('FD', 'Fixed Deposit'), ('MF', 'Mutual 
 INSERT INTO CUS_tVehicles VALUES ('V1', 'Car'), ('V2', 'Two-wheeler');
 INSERT INTO FAM_tMasterCreation VALUES ('B001', 'S01', 'Office Supplies Ltd');
 INSERT INTO CUS_tImgUploadPath VALUES ('/tmp/welnono-uploads');
+INSERT INTO CUS_tCusMst VALUES ('B001', 'C0003', 'Sunrise Traders Pvt Ltd', '04', NULL);
+INSERT INTO CUS_tDirector VALUES ('C0003', 'C0002');
+INSERT INTO LON_tDSAgent VALUES ('DSA01', 'Prime Loans Agency', 'B001');

@@ -60,15 +60,20 @@ Public Class DAL_15GH_mst_Add
         End Try
     End Function
     ''' <summary>
-    ''' Returns the instance's StrLclRet array with "-1" in slot 0. The same array comes back on
-    ''' every call, so slots 1 and 2 hold whatever earlier calls left there.
+    ''' Runs SAM_sChkBrid with strBRXML: "-1" in slot 0 when the branch that it names exists, else
+    ''' "0". The same array comes back on every call, so slots 1 and 2 hold whatever earlier
+    ''' calls left there.
     ''' </summary>
     Public Function FnSAM_sChkBrid(ByVal strUniqueID As String, ByVal strBRXML As String) As String()
         Try
             colParam = New Collection
-
-
-            StrLclRet(0) = "-1"
+            colParam.Add(strBRXML)
+            DSobj = objTxn.FuncSPRtnDS(strUniqueID, "SAM_sChkBrid", colParam)
+            If DSobj.Tables(0).Rows(0)("Result") = -1 Then
+                StrLclRet(0) = "-1"
+            Else
+                StrLclRet(0) = "0"
+            End If
             Return StrLclRet
 
         Catch

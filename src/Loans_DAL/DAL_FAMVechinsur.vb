@@ -75,8 +75,8 @@ Public Class DAL_FAMVechinsur
     '<-----------------------Begin of Function FnSAM_sDSAChkExists---------------->
 
     Public Function FnSAM_sDSAChkExists(ByVal strUniqueID As String, ByVal strBRXML As String) As String()
-        ' Loads strBRXML into colParam under the name @p_strXML. Result is fixed at "0", so
-        ' element 0 of the returned array is always "-1".
+        ' Runs SAM_sDSAChkExists with strBRXML as @p_strXML. Result is the number of agents that
+        ' it finds: "0" gives "-1" in element 0; otherwise "0", with the agents as XML in element 1.
         Dim dsret As DataSet
         Dim Result As String
         Try
@@ -88,9 +88,10 @@ Public Class DAL_FAMVechinsur
             DSobj = New DataSet
 
             With objTxn
+                dsret = .FuncSPRtnDS(strUniqueID, "SAM_sDSAChkExists", colParam)
             End With
 
-            Result = "0"
+            Result = dsret.Tables(0).Rows.Count
             If Result = "0" Then
                 StrLclRet(0) = "-1"
             Else
@@ -107,8 +108,8 @@ Public Class DAL_FAMVechinsur
 
     '<-----------------------Begin of Function FnSAM_sChkBrid---------------->
     Public Function FnSAM_sChkBrid(ByVal strUniqueID As String, ByVal strBRXML As String) As String()
-        ' Loads strBRXML into colParam under the name @p_strXML. Element 0 of the returned array
-        ' is always "-1".
+        ' Runs SAM_sChkBrid with strBRXML as @p_strXML. Element 0 of the returned array is "-1"
+        ' when the branch that it names exists, else "0".
         Try
             colParam = New Collection
             colParam.Add(strBRXML)
@@ -117,11 +118,10 @@ Public Class DAL_FAMVechinsur
             DSobj = New DataSet
 
             With objTxn
+                DSobj = .FuncSPRtnDS(strUniqueID, "SAM_sChkBrid", colParam)
             End With
 
-            ' The Integer -1 is stored as the string "-1". The comparison below converts it back
-            ' to the number -1, so it is true.
-            Dim Result As String = -1
+            Dim Result As String = DSobj.Tables(0).Rows(0)("Result")
             If Result = -1 Then
                 StrLclRet(0) = "-1"
             Else

@@ -98,9 +98,16 @@ Public Class DAL_Nach_mst_Add
     Public Function FnSAM_sChkBrid(ByVal strUniqueID As String, ByVal strBRXML As String) As String()
         Try
             colParam = New Collection
-            ' Always answers "-1" in element 0 and never reads either argument. The same field
-            ' array is returned on every call, and nothing in this class sets elements 1 and 2.
-            StrLclRet(0) = "-1"
+            ' Answers "-1" in element 0 when the branch that strBRXML names exists, else "0". The
+            ' same field array is returned on every call, and nothing in this class sets elements
+            ' 1 and 2.
+            colParam.Add(strBRXML)
+            DSobj = objTxn.FuncSPRtnDS(strUniqueID, "SAM_sChkBrid", colParam)
+            If DSobj.Tables(0).Rows(0)("Result") = -1 Then
+                StrLclRet(0) = "-1"
+            Else
+                StrLclRet(0) = "0"
+            End If
             Return StrLclRet
         Catch
             Throw

@@ -84,7 +84,13 @@ Public Class DAL_Servtax_mst_Add
 
             
             colParam = New Collection
-            StrLclRet(0) = "-1"
+            colParam.Add(strBRXML)
+            DSobj = objTxn.FuncSPRtnDS(strUniqueID, "SAM_sChkBrid", colParam)
+            If DSobj.Tables(0).Rows(0)("Result") = -1 Then
+                StrLclRet(0) = "-1"
+            Else
+                StrLclRet(0) = "0"
+            End If
             Return StrLclRet
 
         Catch

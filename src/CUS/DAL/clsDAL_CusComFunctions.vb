@@ -174,7 +174,7 @@ Namespace CUS.DAL
                 colparamname.Add("@p_MemberNo")
 
                 colParam.Add(CusID)
-
+                Return FnRtnRows(objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMHasRelatives", colParam))
             Catch ex As Exception
                 Throw
             Finally
@@ -210,6 +210,8 @@ Namespace CUS.DAL
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(MemberNo)
+                dsDeposits = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIsMemHasLienMarked", colParam)
+                Return FnRtnRows(dsDeposits)
             Catch ex As Exception
                 Throw
             Finally
@@ -226,6 +228,8 @@ Namespace CUS.DAL
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(MemberNo)
+                dsTotAcctBal = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMSetLienDetl", colParam)
+                Return FnRtnRows(dsTotAcctBal)
             Catch ex As Exception
                 Throw
             Finally
@@ -243,6 +247,8 @@ Namespace CUS.DAL
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(MemberNo)
+                dsTotAcctBal = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMClearLienDetl", colParam)
+                Return FnRtnRows(dsTotAcctBal)
             Catch ex As Exception
                 Throw
             Finally
@@ -259,11 +265,27 @@ Namespace CUS.DAL
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(CustomerId)
+                dsTotAcctBal = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIsDirector", colParam)
+                Return FnRtnRows(dsTotAcctBal)
             Catch ex As Exception
                 Throw
             Finally
                 DSobj = Nothing
             End Try
+        End Function
+
+        ''' <summary>
+        ''' "-1" when the procedure found rows, with them as XML in element 1; "0" when it found none.
+        ''' </summary>
+        Private Function FnRtnRows(ByVal ds As DataSet) As String()
+            Dim strRet(2) As String
+            If ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then
+                strRet(0) = "-1"
+                strRet(1) = ObjTTdll.FnDSToXML(ds)
+            Else
+                strRet(0) = "0"
+            End If
+            Return strRet
         End Function
 #End Region
 
