@@ -234,3 +234,374 @@ CREATE TABLE LON_tDSAgent (
 CREATE PROCEDURE SAM_sDSAChkExists(IN p_strXML TEXT)
     SELECT DSAID, DSAName, BrID FROM LON_tDSAgent WHERE DSAID = ExtractValue(p_strXML, '//DSAID')//
 DELIMITER ;
+
+-- ---------------------------------------------------------------------------------------
+-- Staff: employees, their families, qualifications, languages, careers and transfers
+-- ---------------------------------------------------------------------------------------
+DELIMITER //
+CREATE TABLE SAM_tEmpMst (
+    EmpNo VARCHAR(20) PRIMARY KEY,
+    BrID VARCHAR(20) NOT NULL,
+    EmpName VARCHAR(100) NOT NULL,
+    Designation VARCHAR(50),
+    DOB DATE,
+    JoinDt DATE NOT NULL
+)//
+CREATE PROCEDURE SAM_sFtchEmpPersonal(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, BrID, EmpName, Designation, DOB, JoinDt FROM SAM_tEmpMst WHERE EmpNo = p_EmpNo//
+-- The employee and the branch he serves, for the transfer and deputation screens.
+CREATE PROCEDURE SAM_sEmpTransfer(IN p_EmpNo VARCHAR(20))
+    SELECT e.EmpNo, e.EmpName, e.Designation, e.BrID, b.BrName
+    FROM SAM_tEmpMst e LEFT JOIN SAM_tBranch b ON b.BrID = e.BrID WHERE e.EmpNo = p_EmpNo//
+
+CREATE TABLE SAM_tEmpDependent (EmpNo VARCHAR(20) NOT NULL, DepName VARCHAR(100) NOT NULL, Relation VARCHAR(30), DOB DATE)//
+CREATE PROCEDURE SAM_sFetchEmpDep(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, DepName, Relation, DOB FROM SAM_tEmpDependent WHERE EmpNo = p_EmpNo//
+CREATE TABLE SAM_tEmpQualification (EmpNo VARCHAR(20) NOT NULL, Qualification VARCHAR(100) NOT NULL, Institution VARCHAR(100), PassYear INT)//
+CREATE PROCEDURE SAM_sFetchQualification(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, Qualification, Institution, PassYear FROM SAM_tEmpQualification WHERE EmpNo = p_EmpNo//
+CREATE TABLE SAM_tEmpLang (EmpNo VARCHAR(20) NOT NULL, LangName VARCHAR(30) NOT NULL, CanRead TINYINT, CanWrite TINYINT, CanSpeak TINYINT)//
+CREATE PROCEDURE SAM_sPAYFetchLangs(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, LangName, CanRead, CanWrite, CanSpeak FROM SAM_tEmpLang WHERE EmpNo = p_EmpNo//
+
+CREATE TABLE SAM_tEmpPrvExp (EmpNo VARCHAR(20) NOT NULL, Employer VARCHAR(100) NOT NULL, Designation VARCHAR(50), FromDt DATE, ToDt DATE)//
+CREATE PROCEDURE SAM_sSelEmpPrvExp(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, Employer, Designation, FromDt, ToDt FROM SAM_tEmpPrvExp WHERE EmpNo = p_EmpNo ORDER BY FromDt//
+CREATE TABLE SAM_tEmpCareer (EmpNo VARCHAR(20) NOT NULL, EffDt DATE NOT NULL, Designation VARCHAR(50), BrID VARCHAR(20))//
+CREATE PROCEDURE SAM_sSelEmpCareer(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, EffDt, Designation, BrID FROM SAM_tEmpCareer WHERE EmpNo = p_EmpNo ORDER BY EffDt//
+
+-- TransType T: a transfer; D: a deputation.
+CREATE TABLE SAM_tTransfer (
+    TransID VARCHAR(20) PRIMARY KEY,
+    EmpNo VARCHAR(20) NOT NULL,
+    TransType CHAR(1) NOT NULL,
+    FromBrID VARCHAR(20),
+    ToBrID VARCHAR(20),
+    OrderDt DATE
+)//
+CREATE PROCEDURE SAM_sFtchTransfer(IN p_EmpNo VARCHAR(20))
+    SELECT TransID, EmpNo, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo AND TransType = 'T' ORDER BY OrderDt//
+CREATE PROCEDURE SAM_sFtchDeput(IN p_EmpNo VARCHAR(20))
+    SELECT TransID, EmpNo, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo AND TransType = 'D' ORDER BY OrderDt//
+CREATE PROCEDURE SAM_sSelDeputation(IN p_EmpNo VARCHAR(20))
+    SELECT TransID, EmpNo, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo AND TransType = 'D' ORDER BY OrderDt//
+CREATE PROCEDURE SAM_sFtchView(IN p_EmpNo VARCHAR(20))
+    SELECT TransID, EmpNo, TransType, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo ORDER BY OrderDt//
+
+CREATE PROCEDURE SAM_sFetchBrMst(IN p_BrID VARCHAR(20))
+    SELECT BrID, BrName FROM SAM_tBranch WHERE BrID = p_BrID//
+
+-- ---------------------------------------------------------------------------------------
+-- Benefits: increments, benefits, perquisites and their training
+-- ---------------------------------------------------------------------------------------
+CREATE TABLE SAM_tIncrement (EmpNo VARCHAR(20) NOT NULL, BfID VARCHAR(20) NOT NULL, IncrDt DATE, Amount DECIMAL(18,2))//
+CREATE PROCEDURE SAM_sFetchIncreDetl(IN p_EmpNo VARCHAR(20), IN p_BfID VARCHAR(20))
+    SELECT EmpNo, BfID, IncrDt, Amount FROM SAM_tIncrement WHERE EmpNo = p_EmpNo AND BfID = p_BfID//
+CREATE TABLE SAM_tBenefit (EmpNo VARCHAR(20) NOT NULL, BfID VARCHAR(20) NOT NULL, BfType VARCHAR(30), BfDt DATE, Amount DECIMAL(18,2))//
+CREATE PROCEDURE SAM_sFetchBFDetails(IN p_EmpNo VARCHAR(20), IN p_BfID VARCHAR(20))
+    SELECT EmpNo, BfID, BfType, BfDt, Amount FROM SAM_tBenefit WHERE EmpNo = p_EmpNo AND BfID = p_BfID//
+CREATE TABLE SAM_tPRBenefit (EmpNo VARCHAR(20) NOT NULL, PfID VARCHAR(20) NOT NULL, PfType VARCHAR(30), PfDt DATE)//
+CREATE PROCEDURE SAM_sFetchMainPRBFT(IN p_EmpNo VARCHAR(20), IN p_PfID VARCHAR(20))
+    SELECT EmpNo, PfID, PfType, PfDt FROM SAM_tPRBenefit WHERE EmpNo = p_EmpNo AND PfID = p_PfID//
+CREATE TABLE SAM_tPRBenefitDetl (EmpNo VARCHAR(20) NOT NULL, PfID VARCHAR(20) NOT NULL, Item VARCHAR(50), Amount DECIMAL(18,2))//
+CREATE PROCEDURE SAM_sFetchPRBFDetails(IN p_EmpNo VARCHAR(20), IN p_PfID VARCHAR(20))
+    SELECT EmpNo, PfID, Item, Amount FROM SAM_tPRBenefitDetl WHERE EmpNo = p_EmpNo AND PfID = p_PfID//
+CREATE TABLE SAM_tPRBFTraining (EmpNo VARCHAR(20) NOT NULL, PfID VARCHAR(20) NOT NULL, Course VARCHAR(100), FromDt DATE, ToDt DATE)//
+CREATE PROCEDURE SAM_sFetchPRBFDetl(IN p_EmpNo VARCHAR(20), IN p_PfID VARCHAR(20))
+    SELECT EmpNo, PfID, Course, FromDt, ToDt FROM SAM_tPRBFTraining WHERE EmpNo = p_EmpNo AND PfID = p_PfID//
+
+-- ---------------------------------------------------------------------------------------
+-- Leave: credits, leaves taken, balances
+-- ---------------------------------------------------------------------------------------
+CREATE TABLE SAM_tLvCredit (EmpNo VARCHAR(20) NOT NULL, LvType VARCHAR(10) NOT NULL, CreditDt DATE NOT NULL, Days DECIMAL(6,1) NOT NULL)//
+CREATE TABLE SAM_tLeave (
+    LvID VARCHAR(20) PRIMARY KEY,
+    EmpNo VARCHAR(20) NOT NULL,
+    BrID VARCHAR(20) NOT NULL,
+    LvType VARCHAR(10) NOT NULL,
+    FromDt DATE NOT NULL,
+    ToDt DATE NOT NULL,
+    Days DECIMAL(6,1) NOT NULL
+)//
+CREATE PROCEDURE SAM_sFetchLVDetl(IN p_EmpNo VARCHAR(20), IN p_BrID VARCHAR(20), IN p_LvID VARCHAR(20))
+    SELECT LvID, EmpNo, BrID, LvType, FromDt, ToDt, Days FROM SAM_tLeave WHERE EmpNo = p_EmpNo AND BrID = p_BrID AND LvID = p_LvID//
+-- An employee's balance of a leave type on a date: the days credited less the days taken.
+CREATE FUNCTION SAM_fLvBalance(p_EmpNo VARCHAR(20), p_LvType VARCHAR(10), p_Date DATE) RETURNS DECIMAL(6,1)
+    RETURN (SELECT COALESCE(SUM(Days), 0) FROM SAM_tLvCredit WHERE EmpNo = p_EmpNo AND LvType = p_LvType AND CreditDt <= p_Date)
+         - (SELECT COALESCE(SUM(Days), 0) FROM SAM_tLeave WHERE EmpNo = p_EmpNo AND LvType = p_LvType AND FromDt <= p_Date)//
+CREATE PROCEDURE Emp_sIndLvBalnDetl(IN p_Empno VARCHAR(20), IN p_Lvtype VARCHAR(10), IN p_LvDate VARCHAR(30))
+    SELECT EmpNo, p_Lvtype AS LvType, SAM_fLvBalance(EmpNo, p_Lvtype, p_LvDate) AS Balance FROM SAM_tEmpMst WHERE EmpNo = p_Empno//
+-- The leaves of that type that the employee has on the date.
+CREATE PROCEDURE SAM_sChkCLLeave(IN p_EmpNo VARCHAR(20), IN p_Levtype VARCHAR(10), IN p_TransDt VARCHAR(30))
+    SELECT LvID, EmpNo, LvType, FromDt, ToDt FROM SAM_tLeave
+    WHERE EmpNo = p_EmpNo AND LvType = p_Levtype AND p_TransDt BETWEEN FromDt AND ToDt//
+-- The employee, when by the date he has served the year that privilege leave asks for.
+CREATE PROCEDURE SAM_sPLElgble(IN p_EmpNo VARCHAR(20), IN p_Levtype VARCHAR(10), IN p_TransDt VARCHAR(30))
+    SELECT EmpNo, JoinDt FROM SAM_tEmpMst WHERE EmpNo = p_EmpNo AND JoinDt <= DATE_SUB(p_TransDt, INTERVAL 1 YEAR)//
+
+CREATE TABLE SAM_tLvBalance (
+    EmpNo VARCHAR(20) NOT NULL,
+    BrID VARCHAR(20) NOT NULL,
+    LvType VARCHAR(10) NOT NULL,
+    Month INT NOT NULL,
+    Yr INT NOT NULL,
+    Balance DECIMAL(6,1) NOT NULL,
+    PRIMARY KEY (EmpNo, LvType, Month, Yr)
+)//
+-- The month's balances of a leave type for the branch's employees, at the month's end.
+CREATE PROCEDURE Emp_sLvBalnDetl(IN p_BrID VARCHAR(20), IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4), IN p_LvType VARCHAR(10))
+BEGIN
+    DELETE FROM SAM_tLvBalance WHERE BrID = p_BrID AND LvType = p_LvType AND Month = p_Month AND Yr = p_Yr;
+    INSERT INTO SAM_tLvBalance (EmpNo, BrID, LvType, Month, Yr, Balance)
+        SELECT EmpNo, BrID, p_LvType, p_Month, p_Yr, SAM_fLvBalance(EmpNo, p_LvType, LAST_DAY(MAKEDATE(p_Yr, 1) + INTERVAL (p_Month - 1) MONTH))
+        FROM SAM_tEmpMst WHERE BrID = p_BrID;
+END//
+CREATE PROCEDURE Emp_sChkLevDetl(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, BrID, LvType, Month, Yr, Balance FROM SAM_tLvBalance WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LvType//
+
+-- ---------------------------------------------------------------------------------------
+-- Staff loans and their monthly interest demand (SSL)
+-- ---------------------------------------------------------------------------------------
+CREATE TABLE SAM_tLoanMst (
+    EmpNo VARCHAR(20) NOT NULL,
+    LoanID VARCHAR(20) NOT NULL,
+    LoanType VARCHAR(10) NOT NULL,
+    Amount DECIMAL(18,2) NOT NULL,
+    IntRate DECIMAL(5,2) NOT NULL,
+    EMI DECIMAL(18,2) NOT NULL,
+    Balance DECIMAL(18,2) NOT NULL,
+    SanctionDt DATE,
+    PRIMARY KEY (EmpNo, LoanID)
+)//
+-- The employee's loans of that type that are still running.
+CREATE PROCEDURE SAM_sLoanValid(IN p_EmpNo VARCHAR(20), IN p_LoanType VARCHAR(10))
+    SELECT EmpNo, LoanID, LoanType, Balance FROM SAM_tLoanMst WHERE EmpNo = p_EmpNo AND LoanType = p_LoanType AND Balance > 0//
+CREATE PROCEDURE SAM_sFetchLoanMst(IN p_EmpNo VARCHAR(20), IN p_LoanID VARCHAR(20))
+    SELECT EmpNo, LoanID, LoanType, Amount, IntRate, EMI, Balance, SanctionDt FROM SAM_tLoanMst WHERE EmpNo = p_EmpNo AND LoanID = p_LoanID//
+-- A house building loan.
+CREATE PROCEDURE SAM_sFtchHBL(IN p_EmpNo VARCHAR(20), IN p_LoanID VARCHAR(20))
+    SELECT EmpNo, LoanID, Amount, IntRate, EMI, Balance, SanctionDt FROM SAM_tLoanMst WHERE EmpNo = p_EmpNo AND LoanID = p_LoanID AND LoanType = 'HBL'//
+
+CREATE TABLE SAM_tSSLIntDmnd (
+    EmpNo VARCHAR(20) NOT NULL,
+    LoanID VARCHAR(20) NOT NULL,
+    Month INT NOT NULL,
+    Yr INT NOT NULL,
+    DmndDt DATE,
+    IntAmt DECIMAL(18,2) NOT NULL,
+    PRIMARY KEY (EmpNo, LoanID, Month, Yr)
+)//
+-- Raises the month's interest on every running loan: balance x rate / 1200.
+CREATE PROCEDURE SAM_sSSLIntDmnd(IN p_StrtDt VARCHAR(30), IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+BEGIN
+    DELETE FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr;
+    INSERT INTO SAM_tSSLIntDmnd (EmpNo, LoanID, Month, Yr, DmndDt, IntAmt)
+        SELECT EmpNo, LoanID, p_Month, p_Yr, p_StrtDt, ROUND(Balance * IntRate / 1200, 2) FROM SAM_tLoanMst WHERE Balance > 0;
+END//
+CREATE PROCEDURE SAM_sChkIntDmnd(IN p_StrtDt VARCHAR(30), IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, LoanID, Month, Yr, DmndDt, IntAmt FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
+CREATE PROCEDURE SAM_sChkSSLDmd(IN p_StrtDt VARCHAR(30), IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, LoanID, Month, Yr, DmndDt, IntAmt FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
+-- Whether the month's interest demand, which pay deducts, has been raised.
+CREATE PROCEDURE SAM_sChkPaySSLDmd(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, LoanID, Month, Yr, IntAmt FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
+
+-- ---------------------------------------------------------------------------------------
+-- Pay: the pay master, the monthly run and its loan recovery, supplementary pay
+-- ---------------------------------------------------------------------------------------
+CREATE TABLE SAM_tPayMst (
+    EmpNo VARCHAR(20) PRIMARY KEY,
+    BrID VARCHAR(20) NOT NULL,
+    Basic DECIMAL(18,2) NOT NULL,
+    DA DECIMAL(18,2) NOT NULL,
+    HRA DECIMAL(18,2) NOT NULL,
+    OtherDed DECIMAL(18,2) NOT NULL
+)//
+CREATE PROCEDURE SAM_sValidPay(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, BrID FROM SAM_tPayMst WHERE EmpNo = p_EmpNo//
+CREATE PROCEDURE SAM_sFetchPayMst(IN p_EmpNo VARCHAR(20), IN p_BrID VARCHAR(20))
+    SELECT EmpNo, BrID, Basic, DA, HRA, OtherDed FROM SAM_tPayMst WHERE EmpNo = p_EmpNo AND BrID = p_BrID//
+CREATE PROCEDURE CUS_sfetchBasic(IN p_EmpNo VARCHAR(20))
+    SELECT EmpNo, Basic FROM SAM_tPayMst WHERE EmpNo = p_EmpNo//
+
+CREATE TABLE SAM_tLoanRecovery (
+    EmpNo VARCHAR(20) NOT NULL,
+    LoanID VARCHAR(20) NOT NULL,
+    Month INT NOT NULL,
+    Yr INT NOT NULL,
+    Principal DECIMAL(18,2) NOT NULL,
+    Interest DECIMAL(18,2) NOT NULL,
+    PRIMARY KEY (EmpNo, LoanID, Month, Yr)
+)//
+CREATE TABLE SAM_tPayProcess (
+    EmpNo VARCHAR(20) NOT NULL,
+    BrID VARCHAR(20) NOT NULL,
+    Month INT NOT NULL,
+    Yr INT NOT NULL,
+    Gross DECIMAL(18,2) NOT NULL,
+    LoanDed DECIMAL(18,2) NOT NULL,
+    OtherDed DECIMAL(18,2) NOT NULL,
+    NetPay DECIMAL(18,2) NOT NULL,
+    PRIMARY KEY (EmpNo, Month, Yr)
+)//
+-- The month's pay from the pay master: the running loans' instalments and the month's
+-- interest demand are recovered, and the net pay is the gross less all deductions.
+CREATE PROCEDURE SAM_PayCalculatin(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+BEGIN
+    DELETE FROM SAM_tLoanRecovery WHERE Month = p_Month AND Yr = p_Yr;
+    DELETE FROM SAM_tPayProcess WHERE Month = p_Month AND Yr = p_Yr;
+    INSERT INTO SAM_tLoanRecovery (EmpNo, LoanID, Month, Yr, Principal, Interest)
+        SELECT l.EmpNo, l.LoanID, p_Month, p_Yr, LEAST(l.EMI, l.Balance), COALESCE(d.IntAmt, 0)
+        FROM SAM_tLoanMst l JOIN SAM_tPayMst p ON p.EmpNo = l.EmpNo
+        LEFT JOIN SAM_tSSLIntDmnd d ON d.EmpNo = l.EmpNo AND d.LoanID = l.LoanID AND d.Month = p_Month AND d.Yr = p_Yr
+        WHERE l.Balance > 0;
+    INSERT INTO SAM_tPayProcess (EmpNo, BrID, Month, Yr, Gross, LoanDed, OtherDed, NetPay)
+        SELECT p.EmpNo, p.BrID, p_Month, p_Yr, p.Basic + p.DA + p.HRA, COALESCE(r.Ded, 0), p.OtherDed,
+               p.Basic + p.DA + p.HRA - COALESCE(r.Ded, 0) - p.OtherDed
+        FROM SAM_tPayMst p
+        LEFT JOIN (SELECT EmpNo, SUM(Principal + Interest) AS Ded FROM SAM_tLoanRecovery WHERE Month = p_Month AND Yr = p_Yr GROUP BY EmpNo) r
+            ON r.EmpNo = p.EmpNo;
+END//
+CREATE PROCEDURE SAM_sChkProccess(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, BrID, Month, Yr, Gross, LoanDed, OtherDed, NetPay FROM SAM_tPayProcess WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo//
+CREATE PROCEDURE SAM_sChkPayProcess(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, BrID, Month, Yr, NetPay FROM SAM_tPayProcess WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo//
+CREATE PROCEDURE SAM_sChkRecvProc(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
+    SELECT EmpNo, LoanID, Month, Yr, Principal, Interest FROM SAM_tLoanRecovery WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
+CREATE PROCEDURE SAM_sGetPay(IN p_EmpNo VARCHAR(20), IN p_Yr VARCHAR(4), IN p_Month VARCHAR(2))
+    SELECT EmpNo, BrID, Month, Yr, Gross, LoanDed, OtherDed, NetPay FROM SAM_tPayProcess WHERE EmpNo = p_EmpNo AND Yr = p_Yr AND Month = p_Month//
+-- The branch's pay for the month, which its bills are updated from.
+CREATE PROCEDURE SAM_sValidUpDate(IN p_BrID VARCHAR(20), IN p_Yr VARCHAR(4), IN p_Month VARCHAR(2))
+    SELECT EmpNo, BrID, Month, Yr, NetPay FROM SAM_tPayProcess WHERE BrID = p_BrID AND Yr = p_Yr AND Month = p_Month ORDER BY EmpNo//
+
+CREATE TABLE SAM_tSuplPay (
+    EmpNo VARCHAR(20) NOT NULL,
+    OldEmpNo VARCHAR(20),
+    BrID VARCHAR(20) NOT NULL,
+    Month INT NOT NULL,
+    Yr INT NOT NULL,
+    SupplType VARCHAR(20) NOT NULL,
+    Narration VARCHAR(200),
+    Amount DECIMAL(18,2) NOT NULL
+)//
+CREATE PROCEDURE SAM_sValidSuplUpDate(IN p_EmpNo VARCHAR(20), IN p_BrID VARCHAR(20), IN p_Yr VARCHAR(4), IN p_Month VARCHAR(2))
+    SELECT EmpNo, BrID, Month, Yr, SupplType, Amount FROM SAM_tSuplPay WHERE EmpNo = p_EmpNo AND BrID = p_BrID AND Yr = p_Yr AND Month = p_Month//
+CREATE PROCEDURE SAM_sFetchSuplPay(IN p_BrID VARCHAR(20), IN p_EmpNo VARCHAR(20), IN p_Yr VARCHAR(4), IN p_Month VARCHAR(2))
+    SELECT EmpNo, OldEmpNo, BrID, Month, Yr, SupplType, Narration, Amount FROM SAM_tSuplPay WHERE BrID = p_BrID AND EmpNo = p_EmpNo AND Yr = p_Yr AND Month = p_Month//
+-- The employee's supplementary pay of that type for the month.
+CREATE PROCEDURE SAM_sChkSuplProcess(IN p_Empno VARCHAR(20), IN p_OldEmpno VARCHAR(20), IN p_BranchID VARCHAR(20), IN p_Month VARCHAR(2),
+                                     IN p_Year VARCHAR(4), IN p_SupplType VARCHAR(20), IN p_Narration VARCHAR(200))
+    SELECT EmpNo, OldEmpNo, BrID, Month, Yr, SupplType, Narration, Amount FROM SAM_tSuplPay
+    WHERE EmpNo = p_Empno AND BrID = p_BranchID AND Month = p_Month AND Yr = p_Year AND SupplType = p_SupplType//
+
+-- ---------------------------------------------------------------------------------------
+-- Salary accounts and the posting of pay bills
+-- ---------------------------------------------------------------------------------------
+CREATE TABLE PAY_tSalAcct (
+    BrID VARCHAR(20) NOT NULL,
+    EmpNo VARCHAR(20) NOT NULL,
+    AccType VARCHAR(10) NOT NULL,
+    AcctID VARCHAR(30) NOT NULL,
+    PRIMARY KEY (BrID, EmpNo, AccType)
+)//
+CREATE PROCEDURE PAY_sSalAcctExists(IN p_BrID VARCHAR(20), IN p_EmpID VARCHAR(20), IN p_AccType VARCHAR(10))
+    SELECT IF(EXISTS (SELECT 1 FROM PAY_tSalAcct WHERE BrID = p_BrID AND EmpNo = p_EmpID AND AccType = p_AccType), '-1', '0') AS Msg//
+-- The branch's salary accounts that the month's pay is posted to.
+CREATE PROCEDURE PAY_sPayAcctValidations(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_PostType VARCHAR(30), IN p_BusnDt VARCHAR(30))
+    SELECT p.EmpNo, a.AccType, a.AcctID, p.NetPay FROM SAM_tPayProcess p
+    JOIN PAY_tSalAcct a ON a.BrID = p.BrID AND a.EmpNo = p.EmpNo
+    WHERE p.BrID = p_BrID AND p.Month = p_Month AND p.Yr = p_Year ORDER BY p.EmpNo//
+
+CREATE TABLE PAY_tPayBillPost (
+    BrID VARCHAR(20) NOT NULL,
+    Month INT NOT NULL,
+    Yr INT NOT NULL,
+    PostType VARCHAR(4) NOT NULL,
+    EmpNo VARCHAR(20) NOT NULL,
+    AcctID VARCHAR(30) NOT NULL,
+    Amount DECIMAL(18,2) NOT NULL,
+    BusnsDt DATE,
+    CrtdBy VARCHAR(30)
+)//
+-- Posts the branch's monthly pay to the salary accounts once: Msg -1 when posted, 0 when there
+-- was nothing to post or it had been posted before.
+CREATE PROCEDURE PAY_sPayBillPosting_LON(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
+BEGIN
+    DECLARE v_Posted INT DEFAULT 0;
+    IF NOT EXISTS (SELECT 1 FROM PAY_tPayBillPost WHERE BrID = p_BrID AND Month = p_Month AND Yr = p_Year AND PostType = 'LON') THEN
+        INSERT INTO PAY_tPayBillPost (BrID, Month, Yr, PostType, EmpNo, AcctID, Amount, BusnsDt, CrtdBy)
+            SELECT p.BrID, p.Month, p.Yr, 'LON', p.EmpNo, a.AcctID, p.NetPay, p_BusnsDt, p_CrtdBy
+            FROM SAM_tPayProcess p JOIN PAY_tSalAcct a ON a.BrID = p.BrID AND a.EmpNo = p.EmpNo
+            WHERE p.BrID = p_BrID AND p.Month = p_Month AND p.Yr = p_Year;
+        SET v_Posted = ROW_COUNT();
+    END IF;
+    SELECT IF(v_Posted > 0, '-1', '0') AS Msg;
+END//
+-- The same for the month's supplementary pay.
+CREATE PROCEDURE PAY_sPayBillPosting_Supl(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
+BEGIN
+    DECLARE v_Posted INT DEFAULT 0;
+    IF NOT EXISTS (SELECT 1 FROM PAY_tPayBillPost WHERE BrID = p_BrID AND Month = p_Month AND Yr = p_Year AND PostType = 'SUP') THEN
+        INSERT INTO PAY_tPayBillPost (BrID, Month, Yr, PostType, EmpNo, AcctID, Amount, BusnsDt, CrtdBy)
+            SELECT s.BrID, s.Month, s.Yr, 'SUP', s.EmpNo, a.AcctID, s.Amount, p_BusnsDt, p_CrtdBy
+            FROM SAM_tSuplPay s JOIN PAY_tSalAcct a ON a.BrID = s.BrID AND a.EmpNo = s.EmpNo
+            WHERE s.BrID = p_BrID AND s.Month = p_Month AND s.Yr = p_Year;
+        SET v_Posted = ROW_COUNT();
+    END IF;
+    SELECT IF(v_Posted > 0, '-1', '0') AS Msg;
+END//
+DELIMITER ;
+
+-- ---------------------------------------------------------------------------------------
+-- Assets, share accounts and dividends
+-- ---------------------------------------------------------------------------------------
+DELIMITER //
+CREATE TABLE FAM_tAssetMst (
+    BrID VARCHAR(20) NOT NULL,
+    PrdID VARCHAR(20) NOT NULL,
+    AcctID VARCHAR(20) NOT NULL,
+    AssetName VARCHAR(100) NOT NULL,
+    PurchaseDt DATE NOT NULL,
+    Cost DECIMAL(18,2) NOT NULL,
+    LastDepDt DATE,
+    PRIMARY KEY (BrID, PrdID, AcctID)
+)//
+-- The asset's dates, which its depreciation runs from.
+CREATE PROCEDURE FAM_sfetchDate(IN p_BrID VARCHAR(20), IN p_PrdID VARCHAR(20), IN p_AcctID VARCHAR(20))
+    SELECT BrID, PrdID, AcctID, AssetName, PurchaseDt, LastDepDt, Cost FROM FAM_tAssetMst WHERE BrID = p_BrID AND PrdID = p_PrdID AND AcctID = p_AcctID//
+
+CREATE PROCEDURE CUS_sSelShrAcctInst(IN p_BrID VARCHAR(20), IN p_PrdID VARCHAR(20), IN p_AcctID VARCHAR(20))
+    SELECT BrID, PrdID, AcctID, CusID, Shares FROM CUS_tShrAcctMst WHERE BrID = p_BrID AND PrdID = p_PrdID AND AcctID = p_AcctID//
+
+CREATE TABLE Cus_tDivcalc (
+    BrID VARCHAR(20) NOT NULL,
+    AcctID VARCHAR(20) NOT NULL,
+    Yr INT NOT NULL,
+    Shares INT NOT NULL,
+    DivRate DECIMAL(5,2) NOT NULL,
+    DivAmt DECIMAL(18,2) NOT NULL,
+    PRIMARY KEY (BrID, AcctID, Yr)
+)//
+CREATE TABLE Cus_tDivcalc_h (
+    BrID VARCHAR(20) NOT NULL,
+    AcctID VARCHAR(20) NOT NULL,
+    Yr INT NOT NULL,
+    Shares INT NOT NULL,
+    DivRate DECIMAL(5,2) NOT NULL,
+    DivAmt DECIMAL(18,2) NOT NULL,
+    CalcDt DATE NOT NULL
+)//
+-- The branch's members and share accounts with their dividends, now and before: seven result
+-- sets, renamed by the caller.
+CREATE PROCEDURE Cus_sDivCalcHis(IN p_BrID VARCHAR(20))
+BEGIN
+    SELECT BrID, CusID, CusName, ConstID, DOB FROM CUS_tCusMst WHERE BrID = p_BrID ORDER BY CusID;
+    SELECT d.CusID, d.DepName, d.Relation FROM CUS_tDependentDetl d JOIN CUS_tCusMst c ON c.CusID = d.CusID WHERE c.BrID = p_BrID;
+    SELECT m.CusID, m.IdType, m.IdNo FROM CUS_tMemSubmittedId m JOIN CUS_tCusMst c ON c.CusID = m.CusID WHERE c.BrID = p_BrID;
+    SELECT BrID, PrdID, AcctID, CusID, Shares FROM CUS_tShrAcctMst WHERE BrID = p_BrID ORDER BY AcctID;
+    SELECT BrID, BusnsDt FROM TBLCONTROL WHERE BrID = p_BrID;
+    SELECT BrID, AcctID, Yr, Shares, DivRate, DivAmt FROM Cus_tDivcalc WHERE BrID = p_BrID ORDER BY AcctID, Yr;
+    SELECT BrID, AcctID, Yr, Shares, DivRate, DivAmt, CalcDt FROM Cus_tDivcalc_h WHERE BrID = p_BrID ORDER BY AcctID, Yr, CalcDt;
+END//
+DELIMITER ;

@@ -74,10 +74,11 @@ Public Class ClsDal_DivCalc
 #Region "Function to FuncCUS_sSelCusDetl "
     ''' <summary>
     ''' Only strBrId is sent to Cus_sDivCalcHis. If the procedure returns any table it must return
-    ''' at least seven, or the renaming below throws IndexOutOfRangeException.
+    ''' at least seven, or the renaming below throws IndexOutOfRangeException. Like its twins, it
+    ''' returns the set as XML.
     ''' </summary>
     Public Function FuncCUS_sSelCusDetl(ByVal strUnqID As String, ByVal strBrId As String, _
-                                        ByVal strPrdId As String) As String()
+                                        ByVal strPrdId As String) As String
         Try
             Dim objSTMan As New THEMEPROCBSFRW.FRW.TTDeveloper.StrManip
             colParam = New Collection
@@ -96,6 +97,7 @@ Public Class ClsDal_DivCalc
                 DSObj.Tables(6).TableName = "Cus_tDivcalc_h"
 
             End If
+            Return objSTMan.FnDSToXML(DSObj)
         Catch ex As Exception
             Throw
         End Try

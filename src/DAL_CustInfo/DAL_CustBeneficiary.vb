@@ -340,8 +340,8 @@ Public Class clsDAL_MonBenefit
         End Try
     End Function
     ''' <summary>
-    ''' Calls the same procedure with the same parameters as FnFetchIncreDetl, so both return the
-    ''' same codes and XML.
+    ''' Returns "-1" with the benefit details from SAM_sFetchBFDetails as XML in element 1 when the
+    ''' procedure returns rows, else "0".
     ''' </summary>
     Public Function FnSelBenefitDetl(ByVal uniqueid As String, ByVal EmpID As String, ByVal BfID As String) As String()
         Dim StrRetArr2(2) As String
@@ -350,7 +350,7 @@ Public Class clsDAL_MonBenefit
             colParam.Add(EmpID)
             colParam.Add(BfID)
             DSobj = New DataSet
-            DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sFetchIncreDetl", colParam)
+            DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sFetchBFDetails", colParam)
             If DSobj.Tables.Count > 0 Then
                 If DSobj.Tables(0).Rows.Count > 0 Then
                     StrRetArr2(0) = "-1"

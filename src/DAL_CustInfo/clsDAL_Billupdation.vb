@@ -120,7 +120,7 @@ Public Class clsDAL_Billupdation
         Dim StrRetValue(2) As String
         Try
             colParam = New Collection
-            colParam.Add(BranchID)
+            ' SAM_sGetPay takes employee, year and month; the employee's pay is his branch's.
             colParam.Add(EmpNo)
             colParam.Add(Year)
             colParam.Add(Month)

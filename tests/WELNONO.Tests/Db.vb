@@ -23,6 +23,11 @@ Public Module Db
         End Using
     End Sub
 
+    ''' <summary>Lays the tests' staff, pay and loan rows anew.</summary>
+    Public Sub LoadStaff()
+        Exec(IO.File.ReadAllText(IO.Path.Combine(AppContext.BaseDirectory, "staff.sql")))
+    End Sub
+
     ''' <summary>A request message as the business layer builds it.</summary>
     Public Function Message(strEntity As String, strData As String) As String
         Return "<Message><Entity>" & strEntity & "</Entity><Data><NewDataSet>" & strData & "</NewDataSet></Data></Message>"
