@@ -524,33 +524,27 @@ CREATE TABLE PAY_tPayBillPost (
     BusnsDt DATE,
     CrtdBy VARCHAR(30)
 )//
--- Posts the branch's monthly pay to the salary accounts once: Msg -1 when posted, 0 when there
--- was nothing to post or it had been posted before.
-CREATE PROCEDURE PAY_sPayBillPosting_LON(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
+-- Posts the branch's month to the salary accounts once, from the monthly pay (LON) or the
+-- supplementary pay (SUP): Msg -1 when posted, 0 when there was nothing to post or it had been
+-- posted before.
+CREATE PROCEDURE PAY_sPayBillPost(IN p_PostType VARCHAR(4), IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
 BEGIN
     DECLARE v_Posted INT DEFAULT 0;
-    IF NOT EXISTS (SELECT 1 FROM PAY_tPayBillPost WHERE BrID = p_BrID AND Month = p_Month AND Yr = p_Year AND PostType = 'LON') THEN
+    IF NOT EXISTS (SELECT 1 FROM PAY_tPayBillPost WHERE BrID = p_BrID AND Month = p_Month AND Yr = p_Year AND PostType = p_PostType) THEN
         INSERT INTO PAY_tPayBillPost (BrID, Month, Yr, PostType, EmpNo, AcctID, Amount, BusnsDt, CrtdBy)
-            SELECT p.BrID, p.Month, p.Yr, 'LON', p.EmpNo, a.AcctID, p.NetPay, p_BusnsDt, p_CrtdBy
-            FROM SAM_tPayProcess p JOIN PAY_tSalAcct a ON a.BrID = p.BrID AND a.EmpNo = p.EmpNo
-            WHERE p.BrID = p_BrID AND p.Month = p_Month AND p.Yr = p_Year;
-        SET v_Posted = ROW_COUNT();
-    END IF;
-    SELECT IF(v_Posted > 0, '-1', '0') AS Msg;
-END//
--- The same for the month's supplementary pay.
-CREATE PROCEDURE PAY_sPayBillPosting_Supl(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
-BEGIN
-    DECLARE v_Posted INT DEFAULT 0;
-    IF NOT EXISTS (SELECT 1 FROM PAY_tPayBillPost WHERE BrID = p_BrID AND Month = p_Month AND Yr = p_Year AND PostType = 'SUP') THEN
-        INSERT INTO PAY_tPayBillPost (BrID, Month, Yr, PostType, EmpNo, AcctID, Amount, BusnsDt, CrtdBy)
-            SELECT s.BrID, s.Month, s.Yr, 'SUP', s.EmpNo, a.AcctID, s.Amount, p_BusnsDt, p_CrtdBy
-            FROM SAM_tSuplPay s JOIN PAY_tSalAcct a ON a.BrID = s.BrID AND a.EmpNo = s.EmpNo
+            SELECT s.BrID, s.Month, s.Yr, p_PostType, s.EmpNo, a.AcctID, s.Amount, p_BusnsDt, p_CrtdBy
+            FROM (SELECT BrID, Month, Yr, EmpNo, NetPay AS Amount FROM SAM_tPayProcess WHERE p_PostType = 'LON'
+                  UNION ALL SELECT BrID, Month, Yr, EmpNo, Amount FROM SAM_tSuplPay WHERE p_PostType = 'SUP') s
+            JOIN PAY_tSalAcct a ON a.BrID = s.BrID AND a.EmpNo = s.EmpNo
             WHERE s.BrID = p_BrID AND s.Month = p_Month AND s.Yr = p_Year;
         SET v_Posted = ROW_COUNT();
     END IF;
     SELECT IF(v_Posted > 0, '-1', '0') AS Msg;
 END//
+CREATE PROCEDURE PAY_sPayBillPosting_LON(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
+    CALL PAY_sPayBillPost('LON', p_Month, p_Year, p_BrID, p_BusnsDt, p_CrtdBy)//
+CREATE PROCEDURE PAY_sPayBillPosting_Supl(IN p_Month VARCHAR(2), IN p_Year VARCHAR(4), IN p_BrID VARCHAR(20), IN p_BusnsDt VARCHAR(30), IN p_CrtdBy VARCHAR(30))
+    CALL PAY_sPayBillPost('SUP', p_Month, p_Year, p_BrID, p_BusnsDt, p_CrtdBy)//
 DELIMITER ;
 
 -- ---------------------------------------------------------------------------------------
