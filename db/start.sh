@@ -5,7 +5,7 @@
 set -euo pipefail
 extra=(); for f in "$@"; do extra+=("$(realpath "$f")"); done
 cd "$(dirname "$0")"
-if ! command -v mariadbd >/dev/null 2>&1; then
+if [ ! -x /usr/sbin/mariadbd ]; then
     apt-get update -qq
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mariadb-server >/dev/null
 fi
