@@ -285,7 +285,7 @@ CREATE PROCEDURE SAM_sFtchTransfer(IN p_EmpNo VARCHAR(20))
 CREATE PROCEDURE SAM_sFtchDeput(IN p_EmpNo VARCHAR(20))
     SELECT TransID, EmpNo, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo AND TransType = 'D' ORDER BY OrderDt//
 CREATE PROCEDURE SAM_sSelDeputation(IN p_EmpNo VARCHAR(20))
-    SELECT TransID, EmpNo, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo AND TransType = 'D' ORDER BY OrderDt//
+    CALL SAM_sFtchDeput(p_EmpNo)//
 CREATE PROCEDURE SAM_sFtchView(IN p_EmpNo VARCHAR(20))
     SELECT TransID, EmpNo, TransType, FromBrID, ToBrID, OrderDt FROM SAM_tTransfer WHERE EmpNo = p_EmpNo ORDER BY OrderDt//
 
@@ -402,7 +402,7 @@ END//
 CREATE PROCEDURE SAM_sChkIntDmnd(IN p_StrtDt VARCHAR(30), IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
     SELECT EmpNo, LoanID, Month, Yr, DmndDt, IntAmt FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
 CREATE PROCEDURE SAM_sChkSSLDmd(IN p_StrtDt VARCHAR(30), IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
-    SELECT EmpNo, LoanID, Month, Yr, DmndDt, IntAmt FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
+    CALL SAM_sChkIntDmnd(p_StrtDt, p_Month, p_Yr)//
 -- Whether the month's interest demand, which pay deducts, has been raised.
 CREATE PROCEDURE SAM_sChkPaySSLDmd(IN p_Month VARCHAR(2), IN p_Yr VARCHAR(4))
     SELECT EmpNo, LoanID, Month, Yr, IntAmt FROM SAM_tSSLIntDmnd WHERE Month = p_Month AND Yr = p_Yr ORDER BY EmpNo, LoanID//
