@@ -128,11 +128,11 @@ Public Class DAL_AcctEnq
                             bulkCopy.WriteToServer(dbReader)
                             dbReader.Close()
 
-                            ' Set only when WriteToServer returns. A caught exception leaves
-                            ' p_Result at its previous value.
+                            ' Set only when WriteToServer returns. A caught exception sets
+                            ' p_Result to 0, so the check below reports the failure.
                             p_Result = -1
                         Catch ex As Exception
-                            MsgBox(ex.ToString)
+                            p_Result = 0
                         End Try
                     End Using
 
@@ -159,6 +159,7 @@ Public Class DAL_AcctEnq
         Catch
             Throw
         Finally
+            cn.Close()
 
 
         End Try

@@ -77,12 +77,12 @@ Inherits MarshalByRefObject
     ''' </summary>
     Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal filename As String) As String()
         Dim struniqueid As String
+        Dim con As New OleDbConnection
         Try
 
 
             Dim strquery As String
 
-            Dim con As New OleDbConnection
 
 
             If filepath <> "" Then
@@ -148,12 +148,11 @@ Inherits MarshalByRefObject
                         Try
                             bulkCopy.WriteToServer(dreader)
                             dreader.Close()
-                            ' p_Result becomes -1 only after WriteToServer finishes. A failure is
-                            ' shown in a message box, and p_Result keeps whatever value it held
-                            ' before.
+                            ' p_Result becomes -1 only after WriteToServer finishes. A failure
+                            ' sets it to 0.
                             p_Result = -1
                         Catch ex As Exception
-                            MsgBox(ex.ToString)
+                            p_Result = 0
                         End Try
                     End Using
                 End Using
@@ -183,6 +182,7 @@ Inherits MarshalByRefObject
         Catch ex As Exception
             Throw
         Finally
+            con.Close()
             objDATxn.FuncCloseConnection(struniqueid)
 
         End Try

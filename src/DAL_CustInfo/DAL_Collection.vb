@@ -75,12 +75,12 @@ Namespace DAL_CustInfo
 
 #Region "Regn details upload"
         ''' <summary>
-        ''' Element 0 of the result is "-1" once the bulk copy has run and "0" when filepath is
-        ''' empty. StrLclRet is a class field, so each call sets only element 0.
+        ''' Element 0 of the result is "-1" once the bulk copy has run and "0" when it fails or
+        ''' filepath is empty. StrLclRet is a class field, so each call sets only element 0.
         ''' </summary>
         Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal filename As String) As String()
+            Dim connstr As New OleDbConnection
             Try
-                Dim connstr As New OleDbConnection
                 If filepath <> "" Then
 
                     Dim tempcollNode As New Collection
@@ -146,7 +146,7 @@ Namespace DAL_CustInfo
                                 p_Result = -1
 
                             Catch ex As Exception
-                                MsgBox(ex.ToString)
+                                p_Result = 0
                             End Try
 
                         End Using
@@ -178,6 +178,7 @@ Namespace DAL_CustInfo
             Catch
                 Throw
             Finally
+                connstr.Close()
 
             End Try
         End Function

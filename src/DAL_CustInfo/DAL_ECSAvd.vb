@@ -135,10 +135,10 @@ Public Class DAL_ECSAvd
                             dbReader.Close()
 
                             ' Set only after WriteToServer returns. An exception caught below
-                            ' leaves p_Result at its earlier value.
+                            ' sets p_Result to 0, so the check after it reports the failure.
                             p_Result = -1
                         Catch ex As Exception
-                            MsgBox(ex.ToString)
+                            p_Result = 0
                         End Try
                     End Using
 
@@ -165,6 +165,7 @@ Public Class DAL_ECSAvd
         Catch
             Throw
         Finally
+            cn.Close()
 
 
         End Try

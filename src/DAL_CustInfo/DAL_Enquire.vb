@@ -111,7 +111,7 @@ Public Class DAL_Enquire
                             dataRead.Close()
                             p_Result = -1
                         Catch Ex As Exception
-                            MsgBox(Ex.ToString)
+                            p_Result = 0
                         End Try
                     End Using
                 Finally
@@ -134,6 +134,7 @@ Public Class DAL_Enquire
         Catch
             Throw
         Finally
+            cnExcel.Close()
         End Try
     End Function
     Public Property ScrXmlSchema() As String

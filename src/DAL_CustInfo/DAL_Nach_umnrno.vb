@@ -76,8 +76,8 @@ Namespace DAL_CustInfo
         ''' other flag value opens it through ACE as Excel 2007 or later.
         ''' </summary>
         Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal filename As String) As String()
+            Dim OleDbConnect As New OleDb.OleDbConnection
             Try
-                Dim OleDbConnect As New OleDb.OleDbConnection
 
                 If filepath <> "" Then
                     Dim OleDbCommand As OleDb.OleDbCommand
@@ -141,13 +141,13 @@ Namespace DAL_CustInfo
                             copy.DestinationTableName = "LON_tNachUmnrnoDiff"
                             Try
 
-                                ' An error from the copy is shown in a message box and not
-                                ' rethrown, so the method still returns normally.
+                                ' An error from the copy is not rethrown: it sets p_Result to 0,
+                                ' so the method returns "0".
                                 copy.WriteToServer(dr)
                                 dr.Close()
                                 p_Result = -1
                             Catch ex As Exception
-                                MsgBox(ex.ToString)
+                                p_Result = 0
                             End Try
 
                         End Using
@@ -169,6 +169,8 @@ Namespace DAL_CustInfo
                 End If
             Catch
                 Throw
+            Finally
+                OleDbConnect.Close()
             End Try
         End Function
 

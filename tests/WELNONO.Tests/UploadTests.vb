@@ -34,6 +34,8 @@ Public Class UploadTests
         Assert.Equal("-1", CType(objDal.FnInsertData(Request, strFile, "2", "book.xlsx"), String())(0))
         Assert.Equal({"AC1|2026-01-01|2026-01-31|Paid", "AC2|2026-02-01||Due"},
                      Rows("SELECT AcctID, CAST(FromDt AS CHAR), CAST(ToDt AS CHAR), Status FROM Lon_tCollDet ORDER BY AcctID"))
+        Dim strBadDate = Workbook.Write({"AcctID", "FromDt", "ToDt", "Status"}, {"AC3", "not a date", "2026-01-31", "Paid"})
+        Assert.Equal("0", CType(objDal.FnInsertData(Request, strBadDate, "2", "book.xlsx"), String())(0))
     End Sub
 
     <Fact>
@@ -41,7 +43,10 @@ Public Class UploadTests
         Exec("DELETE FROM LON_tEcsAdvData")
         Dim strFile = Workbook.Write({"Consumercode", "Branch", "CustomerName", "Amount", "Status"},
                                      {"CC1", "B001", "Asha", 1250.5, "OK"}, {})
-        Assert.Equal("-1", New DAL_ECSAvd().FnInsertData(Request, strFile, "2", "ecs.xlsx")(0))
+        Dim objDal As New DAL_ECSAvd()
+        Assert.Equal("-1", objDal.FnInsertData(Request, strFile, "2", "ecs.xlsx")(0))
+        Dim strBadAmount = Workbook.Write({"Consumercode", "Branch", "CustomerName", "Amount", "Status"}, {"CC2", "B001", "Ravi", "twelve", "OK"})
+        Assert.Equal("0", objDal.FnInsertData(Request, strBadAmount, "2", "ecs.xlsx")(0))
         Assert.Equal({"CC1|B001|Asha|1250.50|OK"}, Rows("SELECT Consumercode, Branch, Name, Amt, Status FROM LON_tEcsAdvData"))
     End Sub
 
@@ -50,7 +55,10 @@ Public Class UploadTests
         Exec("DELETE FROM LON_tNachUmnrnoDiff")
         Dim strFile = Workbook.Write({"SLNo", "ConsumerReferenceNumber", "AccountHolderName", "UMNRno", "MandateStatus"},
                                      {1, "REF1", "Asha", "UMRN1", "Active"}, {2})
-        Assert.Equal("-1", New DAL_Nach_umnrno().FnInsertData(Request, strFile, "2", "nach.xlsx")(0))
+        Dim objDal As New DAL_Nach_umnrno()
+        Assert.Equal("-1", objDal.FnInsertData(Request, strFile, "2", "nach.xlsx")(0))
+        Dim strBadNumber = Workbook.Write({"SLNo", "ConsumerReferenceNumber", "AccountHolderName", "UMNRno", "MandateStatus"}, {"two", "REF2", "Ravi", "UMRN2", "Active"})
+        Assert.Equal("0", objDal.FnInsertData(Request, strBadNumber, "2", "nach.xlsx")(0))
         Assert.Equal({"1|REF1|Asha|UMRN1|Active"}, Rows("SELECT SLNo, ConsumerReferenceNumber, AccountHolderName, UMNRno, MandateStatus FROM LON_tNachUmnrnoDiff"))
     End Sub
 
@@ -60,7 +68,11 @@ Public Class UploadTests
         Dim strFile = Workbook.Write({"AcctID", "SecID", "PropID"}, {"AC1", "S1", Nothing}, {Nothing, Nothing, "P2"}, {})
         Dim objBulk As New DAL_Cersai_Bulk()
         Assert.Equal("-1", objBulk.FnInsertData(Request, strFile, "2", "cersai.xlsx")(0))
-        Assert.Equal("-1", New DAL_Cersai_Rpt().FnInsertData(Request, strFile, "2", "cersai.xlsx")(0))
+        Dim objRpt As New DAL_Cersai_Rpt()
+        Assert.Equal("-1", objRpt.FnInsertData(Request, strFile, "2", "cersai.xlsx")(0))
+        Dim strTooLong = Workbook.Write({"AcctID", "SecID", "PropID"}, {New String("A"c, 31), "S3", Nothing})
+        Assert.Equal("0", objBulk.FnInsertData(Request, strTooLong, "2", "cersai.xlsx")(0))
+        Assert.Equal("0", objRpt.FnInsertData(Request, strTooLong, "2", "cersai.xlsx")(0))
         Assert.Equal({"||P2|||", "||P2|U1|20261215093000|2026-12-15", "AC1|S1||||", "AC1|S1||U1|20261215093000|2026-12-15"}.OrderBy(Function(s) s),
                      Rows("SELECT AcctID, SecID, PropID, CrtdBy, CrtdDt, CAST(BusnsDt AS CHAR) FROM Lon_tCersaiUpload").OrderBy(Function(s) s))
         Dim strStaged = objBulk.FnUpdate(Connect())
