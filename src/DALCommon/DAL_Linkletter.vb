@@ -34,6 +34,7 @@ Public Class DAL_Linkletter
 #End Region
 
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -91,9 +92,12 @@ Public Class DAL_Linkletter
                     FileInfo.Delete()
                 End If
                 fs = New System.IO.FileStream(FilePath, System.IO.FileMode.CreateNew)
-                fs.Write(File, 0, File.Length)
-                fs.Close()
-                ObjIMP.Logoff()
+                Try
+                    fs.Write(File, 0, File.Length)
+                Finally
+                    fs.Close()
+                    ObjIMP.Logoff()
+                End Try
             Else
                 FI = New System.IO.FileInfo(FilePath)
                 If FI.Exists Then
@@ -102,8 +106,11 @@ Public Class DAL_Linkletter
 
 
                 FS1 = New System.IO.FileStream(FilePath, System.IO.FileMode.CreateNew)
-                FS1.Write(File, 0, File.Length)
-                FS1.Close()
+                Try
+                    FS1.Write(File, 0, File.Length)
+                Finally
+                    FS1.Close()
+                End Try
 
             End If
             Return True
@@ -143,11 +150,11 @@ Public Class DAL_Linkletter
     Private Function FnIsInUploadPath(ByVal UniqueID As String, ByVal FilePath As String) As Boolean
         Dim dsPath As DataSet = objTxn.FuncSPRtnDS(UniqueID, "CUS_sGetImgUploadPath")
         If dsPath Is Nothing OrElse dsPath.Tables.Count = 0 OrElse dsPath.Tables(0).Rows.Count = 0 OrElse IsDBNull(dsPath.Tables(0).Rows(0).Item(0)) Then
-            Return True
+            Return False
         End If
         Dim strBase As String = Convert.ToString(dsPath.Tables(0).Rows(0).Item(0))
         If strBase.Trim() = "" Then
-            Return True
+            Return False
         End If
         Dim strRoot As String = System.IO.Path.GetFullPath(strBase)
         If Not strRoot.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) Then
