@@ -120,10 +120,6 @@ Public Class ClsDal_DivCalc
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(ColnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(ColnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(DS)
-            ' Serializing escapes angle brackets. These two replacements undo only &gt; and &lt;,
-            ' so validation sees literal markup while &amp; stays escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objbr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception

@@ -270,10 +270,6 @@ Public Class DAL_CDSCRecon
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Escaped angle brackets are turned back into literal characters before validation.
-            ' Other entities such as &amp; are left escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -292,10 +288,10 @@ Public Class DAL_CDSCRecon
     End Property
 #End Region
     ''' <summary>
-    ''' This reuses the class-level StrLclRet, so callers get the same array object each time. On a
-    ''' "0" result, element 1 is not cleared and can still hold XML from an earlier call.
+    ''' Each call returns a new array. On a "0" result, element 1 is empty.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             DSobj = New DataSet
@@ -322,10 +318,11 @@ Public Class DAL_CDSCRecon
 
     ''' <summary>
     ''' The supplied ID is checked against the sequence for strPurpose. On a mismatch, the sequence
-    ''' moves on and element 1 gets the new current value. When the IDs match, the function ends
-    ''' without a Return, so the caller gets Nothing.
+    ''' moves on and element 1 gets the new current value. When the IDs match, the sequence stays
+    ''' and element 1 gets that value.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
 
@@ -341,10 +338,13 @@ Public Class DAL_CDSCRecon
                 End If
                 NextCustID = .GetNextValue(struniqueid, strPurpose)
 
+                StrLclRet(0) = "-1"
                 If (CusID = CurrentCustID) Then
                     ' A matching ID sets the sequence back to the value read at the start. The
                     ' next value fetched above is therefore not kept.
                     .SetNextValue(struniqueid, CurrentCustID, strPurpose)
+                    StrLclRet(1) = CurrentCustID
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, NextCustID, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -165,13 +165,7 @@ Public Class clsDAL_MedBenefit
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Turns escaped angle brackets back into literal characters before validation, so "a
-            ' &lt; b" reaches FnBrValidation as "a < b". Other entities such as &amp; are left as
-            ' they are.
-            strxmlstring = Microsoft.VisualBasic.Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Microsoft.VisualBasic.Replace(strxmlstring, "&lt;", "<")
-            ' Replaces the StrLclRet field with the array returned by FnBrValidation. Later calls
-            ' to Fn_sSelBrName write into that same array.
+            ' Replaces the StrLclRet field with the array returned by FnBrValidation.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, _
             AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
@@ -190,10 +184,10 @@ Public Class clsDAL_MedBenefit
         End Set
     End Property
     ''' <summary>
-    ''' Returns "-1" with the branch XML in element 1 when a row is found, and "0" when not. Element
-    ''' 1 is not cleared on "0", so it still holds what an earlier call on this instance wrote.
+    ''' Returns "-1" with the branch XML in element 1 when a row is found, and "0" when not.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -216,6 +210,7 @@ Public Class clsDAL_MedBenefit
         End Try
     End Function
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
 
@@ -232,13 +227,16 @@ Public Class clsDAL_MedBenefit
                 ' runs.
                 Dim strnewCurval = .GetNextValue(struniqueid, strPurpose)
 
-                ' When CusID matches the current value, the sequence is set back to that value.
-                ' The function then ends without a Return, so the caller gets Nothing.
+                StrLclRet(0) = "-1"
+                ' When CusID matches the current value, the sequence is set back to that value,
+                ' which element 1 returns.
                 If CusID = SCurVal Then
                     .SetNextValue(struniqueid, SCurVal, strPurpose)
+                    StrLclRet(1) = SCurVal
+                    Return StrLclRet
                 Else
                     ' Otherwise the sequence moves on to the fetched next value. Element 1 carries
-                    ' the value read back after the update; element 0 is left as it was.
+                    ' the value read back after the update.
                     .SetNextValue(struniqueid, strnewCurval, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
@@ -405,8 +403,6 @@ Public Class clsDAL_MonBenefit
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            strxmlstring = Microsoft.VisualBasic.Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Microsoft.VisualBasic.Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, _
             AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
@@ -426,10 +422,10 @@ Public Class clsDAL_MonBenefit
     End Property
 
     ''' <summary>
-    ''' "-1" means found and "0" means not found. Element 1 keeps whatever an earlier call left in
-    ''' StrLclRet.
+    ''' "-1" means found and "0" means not found.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -453,10 +449,11 @@ Public Class clsDAL_MonBenefit
 
 
     ''' <summary>
-    ''' Same flow as in clsDAL_MedBenefit. A match with the current value returns Nothing; otherwise
-    ''' element 1 holds the advanced value.
+    ''' Same flow as in clsDAL_MedBenefit. A match with the current value returns it in element 1;
+    ''' otherwise element 1 holds the advanced value.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
 
@@ -468,8 +465,11 @@ Public Class clsDAL_MonBenefit
 
                 Dim strnewCurval = .GetNextValue(struniqueid, strPurpose)
 
+                StrLclRet(0) = "-1"
                 If CusID = SCurVal Then
                     .SetNextValue(struniqueid, SCurVal, strPurpose)
+                    StrLclRet(1) = SCurVal
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strnewCurval, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -265,10 +265,6 @@ Public Class DAL_CustomerMob_Upt
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
 
-            ' Turns escaped angle brackets back into literal characters before validation. Other
-            ' entities such as &amp; stay escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             ' CType accepts "True"/"False" in any case, or a numeric string where "0" means False.
             ' Any other text, including an empty string, throws InvalidCastException.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CType(AllowOverride, Boolean), ScrXmlCaption, strCrtdDtTime, strCrtdBy)
@@ -278,10 +274,10 @@ Public Class DAL_CustomerMob_Upt
         End Try
     End Function
     ''' <summary>
-    ''' Returns the StrLclRet field itself. On a "0" result, element 1 still holds whatever an
-    ''' earlier call on this instance stored there.
+    ''' Returns a new array each call. On a "0" result, element 1 is empty.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -310,6 +306,7 @@ Public Class DAL_CustomerMob_Upt
     ''' use.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             With objseq
@@ -326,14 +323,17 @@ Public Class DAL_CustomerMob_Upt
                 ' The next value is read before the comparison, and both branches then write
                 ' through SetNextValue.
                 strNextValue = objseq.GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' When the caller's ID matches the current value, the current value rather than
                 ' the next one is passed to SetNextValue.
                 If CusID = strCurrentValue Then
                     objseq.SetNextValue(struniqueid, strCurrentValue, strPurpose)
+                    StrLclRet(1) = strCurrentValue
+                    Return StrLclRet
                 Else
                     objseq.SetNextValue(struniqueid, strNextValue, strPurpose)
                     ' Element 1 is read back after the update, so it reflects what the sequence
-                    ' now holds. Element 0 is not set here.
+                    ' now holds.
                     StrLclRet(1) = objseq.GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
                 End If

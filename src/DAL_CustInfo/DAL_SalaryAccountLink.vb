@@ -53,12 +53,12 @@ Public Class DAL_SalaryAccountLink
     End Property
     ''' <summary>
     ''' Returns slot 0 as "-1" when PAY_sSalAcctExists reports Msg "-1" in its first row, and "0"
-    ''' for any other Msg or when no table comes back. Values go to the procedure by position:
+    ''' for any other Msg or when no row comes back. Values go to the procedure by position:
     ''' branch, employee, account type.
     ''' </summary>
     Public Function FnAcctExists(ByVal strUnqID As String, ByVal StrbrID As String, ByVal StrEmpID As String, ByVal straccType As String) As String()
 
-        Dim StrErrArr(2) As String
+        Dim StrLclRet(2) As String
         Try
             colParam = New Collection
             colParamName = New Collection
@@ -82,6 +82,8 @@ Public Class DAL_SalaryAccountLink
                     Else
                         StrLclRet(0) = "0"
                     End If
+                Else
+                    StrLclRet(0) = "0"
                 End If
             Else
                 StrLclRet(0) = "0"

@@ -193,10 +193,6 @@ Public Class clsDAL_Billupdation
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only these two entities are turned back into angle brackets. Others, such as &amp;,
-            ' stay escaped in what the validator receives.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -214,10 +210,10 @@ Public Class clsDAL_Billupdation
     End Property
 
     ''' <summary>
-    ''' StrLclRet is a field, so each call returns the same array instance. Element 1 is not cleared
-    ''' when no rows are found.
+    ''' Each call returns a new array. Element 1 is set only when rows are found.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             DSobj = New DataSet
@@ -250,6 +246,7 @@ Public Class clsDAL_Billupdation
     ''' is set to that same value; otherwise it is moved to the next value.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim strcusid, Strnext, seqno As String
@@ -267,15 +264,13 @@ Public Class clsDAL_Billupdation
                 ' branch.
                 Strnext = .GetNextValue(struniqueid, strPurpose)
 
+                StrLclRet(0) = "-1"
                 If CusID = strcusid Then
                     .SetNextValue(struniqueid, strcusid, strPurpose)
-                    ' Exit Function in a Function returns Nothing, so callers get null rather than
-                    ' an array on a match.
-                    Exit Function
+                    StrLclRet(1) = strcusid
                 Else
                     .SetNextValue(struniqueid, Strnext, strPurpose)
-                    ' Element 1 gets the value read back after the update. Element 0 is not set
-                    ' here.
+                    ' Element 1 gets the value read back after the update.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                 End If
 

@@ -157,9 +157,6 @@ Public Class clsDAL_BrMaster
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only &gt; and &lt; are turned back into brackets. Other entities stay escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
 
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
@@ -179,10 +176,10 @@ Public Class clsDAL_BrMaster
     End Property
 
     ''' <summary>
-    ''' The array returned is the shared field, so element 1 keeps earlier XML when this call finds
-    ''' no rows.
+    ''' Element 1 is set only when this call finds rows.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             DSobj = New DataSet
@@ -211,9 +208,10 @@ Public Class clsDAL_BrMaster
 
     End Function
     ''' <summary>
-    ''' On a match the sequence is set to CusID's value and the function returns Nothing.
+    ''' On a match the sequence is set to CusID's value, which element 1 returns.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim strcusid, Strnext, seqno As String
@@ -230,12 +228,13 @@ Public Class clsDAL_BrMaster
                 ' Fetched on both paths, but used only when CusID does not match.
                 Strnext = .GetNextValue(struniqueid, strPurpose)
 
+                StrLclRet(0) = "-1"
                 If CusID = strcusid Then
                     .SetNextValue(struniqueid, strcusid, strPurpose)
-                    Exit Function
+                    StrLclRet(1) = strcusid
                 Else
                     .SetNextValue(struniqueid, Strnext, strPurpose)
-                    ' Only element 1 is written, with the value read back after the update.
+                    ' Element 1 gets the value read back after the update.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                 End If
 

@@ -158,11 +158,6 @@ Namespace DAL_CustInfo
                 strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
                 strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
                 strxmlstring = ObjTTdll.FnDSToXML(ds)
-                ' Escaped angle brackets are turned back into raw ones, so markup escaped inside
-                ' field values reaches the validator as markup. Other entities such as &amp; are
-                ' left as they are.
-                strxmlstring = Replace(strxmlstring, "&gt;", ">")
-                strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
                 StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
                 Return StrLclRet
@@ -186,6 +181,7 @@ Namespace DAL_CustInfo
         ''' "0" when nothing is found.
         ''' </summary>
         Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+            Dim StrLclRet(2) As String
             Try
                 DSobj = New DataSet
                 colParam = New Collection
@@ -215,6 +211,7 @@ Namespace DAL_CustInfo
         ''' string selects the sequence in every call below.
         ''' </summary>
         Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+            Dim StrLclRet(2) As String
             Try
                 With objseq
                     Dim CurrNo As String
@@ -230,11 +227,14 @@ Namespace DAL_CustInfo
                     ' The next value is fetched on both paths, before the comparison.
                     NrstNo = .GetNextValue(struniqueid, strPurpose, "")
 
+                    StrLclRet(0) = "-1"
                     ' When the caller's id equals the current value, that same value is written
                     ' back as the next value.
                     If CusID = CurrNo Then
 
                         .SetNextValue(struniqueid, CurrNo, strPurpose, "", "")
+                        StrLclRet(1) = CurrNo
+                        Return StrLclRet
                     Else
 
                         ' Otherwise the fetched next value is stored, and slot 1 returns the

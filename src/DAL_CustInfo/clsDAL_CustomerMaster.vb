@@ -281,10 +281,6 @@ Public Class clsDAL_CustomerMaster
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Literal angle brackets are restored before validation, so "a &lt; b" reaches
-            ' FnBrValidation as "a < b". Other entities such as &amp; stay escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -302,10 +298,10 @@ Public Class clsDAL_CustomerMaster
     End Property
 
     ''' <summary>
-    ''' Same "-1"/"0" convention, but the array returned is the shared StrLclRet field, not a new
-    ''' one.
+    ''' Same "-1"/"0" convention.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -333,6 +329,7 @@ Public Class clsDAL_CustomerMaster
     ''' InitializeSeqProperties before GetNextValue is read.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Dim strLocalId, strRetValue As String
         Try
             With objseq
@@ -341,11 +338,14 @@ Public Class clsDAL_CustomerMaster
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
                 strRetValue = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' If CusID equals the value read before GetNextValue, that earlier value is
                 ' written back instead of strRetValue. Otherwise the next value is stored, and the
                 ' resulting current value is returned in element 1 of StrLclRet.
                 If CusID = strLocalId Then
                     .SetNextValue(struniqueid, strLocalId, strPurpose)
+                    StrLclRet(1) = strLocalId
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strRetValue, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -37,9 +37,8 @@ Public Class clsDAL_DAdetails
     Dim strerrmsg As String
     Dim objxml As New clsXMLMessage
     ''' <summary>
-    ''' StrLclRet and the other fields are shared by every call on one instance. A returned array is
-    ''' this same object, so a later call can overwrite what an earlier caller still holds. New
-    ''' String(2) gives three slots, indexes 0 to 2.
+    ''' StrLclRet and the other fields are shared by every call on one instance. New String(2) gives
+    ''' three slots, indexes 0 to 2.
     ''' </summary>
     Dim StrLclRet() As String = New String(2) {}
     Dim StrLclRtn() As String = New String(2) {}
@@ -153,11 +152,6 @@ Public Class clsDAL_DAdetails
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
 
-            ' Entity-encoded angle brackets are turned back into literal characters before
-            ' validation. This rewrites every occurrence in the string, including ones inside
-            ' field values.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             ' Argument order must match FnBrValidation: screen, XML, mode, session id, language,
             ' override flag, caption, timestamp, user.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
@@ -178,10 +172,10 @@ Public Class clsDAL_DAdetails
 
 
     ''' <summary>
-    ''' "-1" means the branch was found, with the XML in slot 1; "0" means none. On "0", slot 1
-    ''' keeps whatever a previous call put there, so read it only after checking slot 0.
+    ''' "-1" means the branch was found, with the XML in slot 1; "0" means none, and slot 1 is empty.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection()
@@ -206,6 +200,7 @@ Public Class clsDAL_DAdetails
     End Function
     ' functionality for the validation of cust id.
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             Dim strCurVal As String
             Dim strNextId As String
@@ -218,12 +213,14 @@ Public Class clsDAL_DAdetails
                 End If
                 ' The next value is read before the comparison, so it is fetched in both branches.
                 strNextId = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 If CusID = strCurVal Then
                     .SetNextValue(struniqueid, strCurVal, strPurpose)
+                    StrLclRet(1) = strCurVal
+                    Return StrLclRet
                 Else
                     ' When the given id differs from the current value, the sequence moves to the
-                    ' next value. Slot 1 returns the value read back afterwards. Slot 0 is not set
-                    ' here.
+                    ' next value. Slot 1 returns the value read back afterwards.
                     .SetNextValue(struniqueid, strNextId, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet

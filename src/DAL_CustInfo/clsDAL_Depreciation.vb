@@ -42,9 +42,8 @@ Public Class clsDAL_Depreciation
     Dim strerrmsg As String
     Dim objxml As New clsXMLMessage
     ''' <summary>
-    ''' These fields are shared by every call on one instance. StrLclRet is returned as the same
-    ''' object each time, so one call's result can be overwritten by the next. New String(2) gives
-    ''' three slots, indexes 0 to 2.
+    ''' These fields are shared by every call on one instance. New String(2) gives three slots,
+    ''' indexes 0 to 2.
     ''' </summary>
     Dim StrLclRet() As String = New String(2) {}
     Dim StrLclRtn() As String = New String(2) {}
@@ -127,8 +126,7 @@ Public Class clsDAL_Depreciation
 
     ''' <summary>
     ''' Returns "-1" with the XML in slot 1 when FAM_sfetchDate yields rows, and "0" otherwise.
-    ''' strResult is local, so each call gets a fresh array, unlike the methods that return
-    ''' StrLclRet.
+    ''' strResult is local, so each call gets a fresh array.
     ''' </summary>
     Public Function FnFetchBasic(ByVal strUnqID As String, ByVal StrBrId As String, ByVal strPrdId As String, ByVal StrAcctId As String) As String()
         Dim strResult() As String = New String(2) {}
@@ -178,10 +176,6 @@ Public Class clsDAL_Depreciation
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
 
-            ' Entity-encoded angle brackets become literal characters before validation, including
-            ' any inside field values.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             ' Argument order must match FnBrValidation: screen, XML, mode, session id, language,
             ' override flag, caption, timestamp, user.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
@@ -202,10 +196,10 @@ Public Class clsDAL_Depreciation
 
 
     ''' <summary>
-    ''' "-1" means the branch was found, with the XML in slot 1; "0" means none. On "0", slot 1
-    ''' still holds the previous call's XML.
+    ''' "-1" means the branch was found, with the XML in slot 1; "0" means none, and slot 1 is empty.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection()
@@ -230,6 +224,7 @@ Public Class clsDAL_Depreciation
     End Function
     ' functionality for the validation of cust id.
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             Dim strCurVal As String
             Dim strNextId As String
@@ -241,12 +236,14 @@ Public Class clsDAL_Depreciation
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
                 strNextId = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 If CusID = strCurVal Then
                     .SetNextValue(struniqueid, strCurVal, strPurpose)
+                    StrLclRet(1) = strCurVal
+                    Return StrLclRet
                 Else
                     ' When the given id differs from the current value, the sequence moves to the
-                    ' next value and slot 1 returns the value read back afterwards. Slot 0 is not
-                    ' set here, so it keeps any earlier value.
+                    ' next value and slot 1 returns the value read back afterwards.
                     .SetNextValue(struniqueid, strNextId, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet

@@ -203,6 +203,7 @@ Public Class clsDAL_DeputationDetl
     ''' "-1" means the branch was found, with the XML in element 1. "0" means no table or no rows.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             DSobj = New DataSet
@@ -231,6 +232,7 @@ Public Class clsDAL_DeputationDetl
 
 #Region " Function FuncGenCusIDChk:retuns Customer ID for a branch"
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             Dim strCusID1, strCusId2 As String
             With objseq
@@ -241,11 +243,14 @@ Public Class clsDAL_DeputationDetl
                 ' The sequence is advanced before the comparison, so both the earlier value and
                 ' the advanced value are available to the branches below.
                 strCusId2 = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' If the caller's ID equals the value read before the advance, that earlier value
                 ' is passed to SetNextValue. Otherwise the advanced value is passed, and the
                 ' current value is returned in element 1.
                 If CusID = strCusID1 Then
                     .SetNextValue(struniqueid, strCusID1, strPurpose)
+                    StrLclRet(1) = strCusID1
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strCusId2, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

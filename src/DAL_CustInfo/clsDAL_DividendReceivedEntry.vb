@@ -125,10 +125,6 @@ Public Class clsDAL_DividendReceivedEntry
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Undoes only the &gt; and &lt; escaping added by serialization, so validation gets
-            ' literal markup. &amp; stays escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -152,6 +148,7 @@ Public Class clsDAL_DividendReceivedEntry
     ''' "-1" means the branch was found, with the XML in element 1. "0" means no table or no rows.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             DSobj = New DataSet
@@ -178,6 +175,7 @@ Public Class clsDAL_DividendReceivedEntry
     End Function
 
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             Dim strCusID1, strCusId2 As String
             With objseq
@@ -186,11 +184,14 @@ Public Class clsDAL_DividendReceivedEntry
                 ' yet, so it is initialized first.
                 If strCusID1 = "" Then .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 strCusId2 = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' The comparison uses the value read before GetNextValue. On a match that earlier
                 ' value is passed to SetNextValue. Otherwise the advanced value is passed, and the
                 ' current value is returned in element 1.
                 If CusID = strCusID1 Then
                     .SetNextValue(struniqueid, strCusID1, strPurpose)
+                    StrLclRet(1) = strCusID1
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strCusId2, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -195,10 +195,6 @@ Public Class clsDAL_EmpCareer
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Turns escaped angle brackets back into literal < and > before validation. Other
-            ' entities such as &amp; are left as they are.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -217,11 +213,10 @@ Public Class clsDAL_EmpCareer
         End Set
     End Property
     ''' <summary>
-    ''' Returns "-1" with the XML in element 1 when the branch is found, otherwise "0". The array
-    ''' returned is the StrLclRet field itself, so on "0" element 1 keeps whatever an earlier call
-    ''' left there.
+    ''' Returns "-1" with the XML in element 1 when the branch is found, otherwise "0".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -249,6 +244,7 @@ Public Class clsDAL_EmpCareer
     ''' value yet, it is set up first.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             Dim oldID As String
             Dim NewID As String
@@ -259,10 +255,13 @@ Public Class clsDAL_EmpCareer
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 NewID = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' When the caller's id equals the current value, the next value is set back to
-                ' that id. The function then ends without Return, so it yields Nothing.
+                ' that id, which element 1 returns.
                 If CusID = oldID Then
                     .SetNextValue(struniqueid, oldID, strPurpose, "", "")
+                    StrLclRet(1) = oldID
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, NewID, strPurpose, "", "")
                     ' Element 1 gets the current value read back after the update, not NewID

@@ -133,10 +133,6 @@ Public Class clsDAL_EmpExit
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only &gt; and &lt; are turned back into literal brackets; other entities stay
-            ' escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -154,10 +150,10 @@ Public Class clsDAL_EmpExit
         End Set
     End Property
     ''' <summary>
-    ''' The returned array is the StrLclRet field, so on "0" element 1 keeps a value from an earlier
-    ''' call.
+    ''' Returns "-1" with the XML in element 1 when the branch is found, otherwise "0".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -181,6 +177,7 @@ Public Class clsDAL_EmpExit
         End Try
     End Function
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             Dim oldID As String
             Dim NewID As String
@@ -191,10 +188,12 @@ Public Class clsDAL_EmpExit
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 NewID = .GetNextValue(struniqueid, strPurpose, "")
-                ' A matching id sets the next value back to that id and falls through without
-                ' Return, so the result is Nothing.
+                StrLclRet(0) = "-1"
+                ' A matching id sets the next value back to that id, which element 1 returns.
                 If CusID = oldID Then
                     .SetNextValue(struniqueid, oldID, strPurpose, "", "")
+                    StrLclRet(1) = oldID
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, NewID, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

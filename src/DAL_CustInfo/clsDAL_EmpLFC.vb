@@ -211,10 +211,6 @@ Public Class clsDAL_EmpLFC
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only &gt; and &lt; are turned back into angle brackets, and other entities pass
-            ' through unchanged.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
             ' CBool accepts "True", "False" or numeric text. Any other text raises
             ' InvalidCastException before validation runs.
@@ -235,12 +231,12 @@ Public Class clsDAL_EmpLFC
     End Property
 
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
             colParam.Add(strBrID, Nothing, Nothing, Nothing)
             DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
-            ' The result is written into the shared field StrLclRet rather than a local array.
             If DSobj.Tables.Count <> 0 Then
                 If DSobj.Tables(0).Rows.Count <> 0 Then
                     StrLclRet(0) = "-1"
@@ -259,6 +255,7 @@ Public Class clsDAL_EmpLFC
         End Try
     End Function
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             With objseq
@@ -270,11 +267,14 @@ Public Class clsDAL_EmpLFC
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
                 Dim StrNxtVal As String = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' When CusID equals the current value, that value is written back. Otherwise the
                 ' sequence moves to StrNxtVal, and the value that is then current is returned in
                 ' slot 1.
                 If CusID = StrCurntVal Then
                     .SetNextValue(struniqueid, StrCurntVal, strPurpose)
+                    StrLclRet(1) = StrCurntVal
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, StrNxtVal, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -267,10 +267,6 @@ Public Class clsDAL_EmpLeave
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only &gt; and &lt; are turned back into angle brackets before validation. Other
-            ' entities such as &amp; pass through unchanged.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
             ' CBool accepts "True", "False" or numeric text, where "0" is False and any other
             ' number is True. Any other text raises InvalidCastException before validation runs.
@@ -281,13 +277,13 @@ Public Class clsDAL_EmpLeave
         End Try
     End Function
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
             colParam.Add(strBrID, Nothing, Nothing, Nothing)
             DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
-            ' Uses the same "-1"/"0" convention, but the result is written into the shared field
-            ' StrLclRet rather than a local array.
+            ' Uses the same "-1"/"0" convention.
             If DSobj.Tables.Count <> 0 Then
                 If DSobj.Tables(0).Rows.Count <> 0 Then
                     StrLclRet(0) = "-1"
@@ -306,6 +302,7 @@ Public Class clsDAL_EmpLeave
         End Try
     End Function
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             With objseq
@@ -319,11 +316,14 @@ Public Class clsDAL_EmpLeave
                 ' The next value is read before the comparison, so both branches have the current
                 ' and next values at hand.
                 Dim StrNxtVal As String = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' When CusID equals the current value, the current value is written back as the
                 ' next value. Otherwise the sequence moves to StrNxtVal, and the value that is
                 ' then current is returned in slot 1.
                 If CusID = StrCurntVal Then
                     .SetNextValue(struniqueid, StrCurntVal, strPurpose)
+                    StrLclRet(1) = StrCurntVal
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, StrNxtVal, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -150,11 +150,11 @@ Public Class clsDAL_FASExecution
         End Try
     End Function
     ''' <summary>
-    ''' Posts the pay bill for one branch and period. The return array is the class-level StrLclRet,
-    ''' not the local StrLclRt.
+    ''' Posts the pay bill for one branch and period. Element 0 is "-1" when the first row's Msg
+    ''' is "-1", else "0".
     ''' </summary>
     Function FnPayBillPost(ByVal uniqueid As String, ByVal StrbrID As String, ByVal StrMnth As String, ByVal StrYr As String, ByVal StrPostType As String, ByVal StrDate As String, ByVal StrUsrId As String) As String()
-        Dim StrLclRt(2) As String
+        Dim StrLclRet(2) As String
         Try
             Dim Objresult As New TTDataAccess.FRW.TTDataAccess.DAComCon
             Dim Stdmsg As String
@@ -198,6 +198,8 @@ Public Class clsDAL_FASExecution
                     Else
                         StrLclRet(0) = "0"
                     End If
+                Else
+                    StrLclRet(0) = "0"
                 End If
             Else
                 StrLclRet(0) = "0"
@@ -309,10 +311,6 @@ Public Class clsDAL_FASExecution
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Serialisation escapes angle brackets. This turns only "&gt;" and "&lt;" back into
-            ' ">" and "<" before validation, so "&lt;Row&gt;" becomes "<Row>".
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             ' The array returned by validation replaces the class-level StrLclRet and is handed
             ' back unchanged.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
@@ -332,13 +330,14 @@ Public Class clsDAL_FASExecution
     End Property
     'Function to get Branch Name by Passing BranchID
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
             colParam.Add(strBrID)
             DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
 
-            ' Returns the class-level StrLclRet itself. The "0" paths set only slot 0.
+            ' The "0" paths set only slot 0.
             If DSobj.Tables.Count <> 0 Then
                 If DSobj.Tables(0).Rows.Count <> 0 Then
                     StrLclRet(0) = "-1"
@@ -364,6 +363,7 @@ Public Class clsDAL_FASExecution
     ''' in slot 1.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim Curval As String
@@ -375,10 +375,13 @@ Public Class clsDAL_FASExecution
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 Nextval = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' When CusID equals the current value, the next value is set to that same current
-                ' value and the function returns Nothing. Otherwise the sequence moves to Nextval.
+                ' value, which slot 1 returns. Otherwise the sequence moves to Nextval.
                 If CusID = Curval Then
                     .SetNextValue(struniqueid, Curval, strPurpose, "", "")
+                    StrLclRet(1) = Curval
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, Nextval, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

@@ -107,8 +107,6 @@ Public Class clsDAL_GOIInvestments
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
             Return StrLclRet
         Catch ex As Exception
@@ -127,6 +125,7 @@ Public Class clsDAL_GOIInvestments
 
     End Property
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -151,6 +150,7 @@ Public Class clsDAL_GOIInvestments
     End Function
 
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim A As String
@@ -162,8 +162,11 @@ Public Class clsDAL_GOIInvestments
                 End If
 
                 B = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 If CusID = A Then
                     .SetNextValue(struniqueid, A, strPurpose, "", "")
+                    StrLclRet(1) = A
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, B, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

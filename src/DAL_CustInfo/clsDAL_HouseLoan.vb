@@ -169,10 +169,6 @@ Public Class clsDAL_HouseLoan
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only "&gt;" and "&lt;" are restored to angle brackets before the XML goes to
-            ' validation.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
 
             Return StrLclRet
@@ -190,6 +186,7 @@ Public Class clsDAL_HouseLoan
     End Property
     'Function to get Branch Name by Passing BranchID
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -218,10 +215,11 @@ Public Class clsDAL_HouseLoan
     End Function
     ''' <summary>
     ''' When the sequence has no current value, InitializeSeqProperties is called first. A CusID
-    ''' equal to the current value returns Nothing. Any other CusID advances the sequence and
-    ''' returns the new current value in slot 1.
+    ''' equal to the current value returns that value in slot 1. Any other CusID advances the
+    ''' sequence and returns the new current value in slot 1.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim Curval As String
@@ -231,8 +229,11 @@ Public Class clsDAL_HouseLoan
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 Nextval = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 If CusID = Curval Then
                     .SetNextValue(struniqueid, Curval, strPurpose, "", "")
+                    StrLclRet(1) = Curval
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, Nextval, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

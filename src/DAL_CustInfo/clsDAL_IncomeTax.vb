@@ -120,10 +120,6 @@ Namespace DAL_CustInfo
 				strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 				strxmlstring = ObjTTdll.FnDSToXML(ds)
 
-				' Turns escaped angle brackets back into markup before validation, so it must run
-				' after FnDSToXML. Other entities such as &amp; stay escaped.
-				strxmlstring = Replace(strxmlstring, "&gt;", ">")
-				strxmlstring = Replace(strxmlstring, "&lt;", "<")
 				' CBool accepts "True", "False" or a number, and any other AllowOverride text
 				' throws.
 				StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
@@ -145,6 +141,7 @@ Namespace DAL_CustInfo
 		''' FuncCUS_sSelCheckSum.
 		''' </summary>
 		Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+			Dim StrLclRet(2) As String
 			Try
 				DSobj = New DataSet
 				colParam = New Collection
@@ -152,8 +149,7 @@ Namespace DAL_CustInfo
 				DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
 				If DSobj.Tables.Count <> 0 Then
 					If DSobj.Tables(0).Rows.Count <> 0 Then
-						' StrLclRet is a field shared across calls, and element 1 is written only
-						' when a row is found.
+						' Element 1 is written only when a row is found.
 						StrLclRet(0) = "-1"
 						StrLclRet(1) = ObjTTdll.FnDSToXML(DSobj)
 						Return StrLclRet
@@ -171,6 +167,7 @@ Namespace DAL_CustInfo
 			End Try
 		End Function
 		Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+			Dim StrLclRet(2) As String
 			Try
 				With objseq
 					Dim strCurSeqNo As String = .GetCurrentValue(struniqueid, strPurpose, "")
@@ -182,8 +179,11 @@ Namespace DAL_CustInfo
 					' The next value is drawn before CusID is compared, so it is drawn on both
 					' paths.
 					Dim strNewSeqNo As String = .GetNextValue(struniqueid, strPurpose, "")
+					StrLclRet(0) = "-1"
 					If CusID = strCurSeqNo Then
 						.SetNextValue(struniqueid, strCurSeqNo, strPurpose, "", "")
+						StrLclRet(1) = strCurSeqNo
+						Return StrLclRet
 					Else
 						' When CusID differs, the drawn value is stored and the current value read
 						' back is returned in element 1.

@@ -133,10 +133,6 @@ Public Class clsDAL_LIC
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Escaped angle brackets in cell values are turned back into literal markup before
-            ' validation. "&amp;" is left escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             ' CBool throws if AllowOverride is not "True", "False" or numeric text.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
@@ -154,14 +150,14 @@ Public Class clsDAL_LIC
         End Get
     End Property
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet()
             colParam = New Collection()
             colParam.Add(strBrID)
             DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
             ' Here "-1" means the branch was found, the reverse of the checksum convention.
-            ' Element 1 is set only on "-1", and since StrLclRet is a field it otherwise keeps
-            ' whatever an earlier call left there.
+            ' Element 1 is set only on "-1".
             If DSobj.Tables.Count <> 0 Then
                 If DSobj.Tables(0).Rows.Count <> 0 Then
                     StrLclRet(0) = "-1"
@@ -180,6 +176,7 @@ Public Class clsDAL_LIC
         End Try
     End Function
     Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             With objseq
@@ -194,11 +191,14 @@ Public Class clsDAL_LIC
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
                 strNextValue = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 ' If the supplied ID equals the current value, the sequence is set back to that
                 ' same value and does not advance. Otherwise it moves to the next value, and the
                 ' new current value is returned in element 1.
                 If CusID = StrCurValue Then
                     .SetNextValue(struniqueid, StrCurValue, strPurpose)
+                    StrLclRet(1) = StrCurValue
+                    Return StrLclRet
 
 
                 Else

@@ -246,10 +246,6 @@ Public Class clsDAL_LeaveCalculation
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Turns escaped angle brackets back into raw characters before validation. This also
-            ' unescapes any bracket that was escaped inside a value.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
             Return StrLclRet
         Catch exp As Exception
@@ -267,10 +263,10 @@ Public Class clsDAL_LeaveCalculation
     End Property
 
     ''' <summary>
-    ''' Returns the shared StrLclRet array, so a later call changes values a caller already holds.
     ''' Read element 1 only when element 0 is "-1".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             DSobj = New DataSet
@@ -296,10 +292,11 @@ Public Class clsDAL_LeaveCalculation
     End Function
 
     ''' <summary>
-    ''' Creates the sequence named by strPurpose on first use. Element 1 gets the current value only
-    ''' when CusID differs from it.
+    ''' Creates the sequence named by strPurpose on first use. Element 1 gets the current value,
+    ''' advanced first when CusID differs from it.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim strCurValue As String = .GetCurrentValue(struniqueid, strPurpose, "")
@@ -311,10 +308,13 @@ Public Class clsDAL_LeaveCalculation
                 End If
 
                 Dim strNewSeq As String = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' On a just-created sequence strCurValue is "", so only an empty CusID takes this
                 ' branch.
                 If CusID = strCurValue Then 'compare Transaction No and Current sequence number
                     .SetNextValue(struniqueid, strCurValue, strPurpose, "", "")
+                    StrLclRet(1) = strCurValue
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNewSeq, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

@@ -123,10 +123,6 @@ Public Class clsDAL_LedgerEntry
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Unescapes angle brackets in the serialized data before business-rule validation.
-            ' Brackets that were escaped inside values are unescaped too.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
             Return StrLclRet
         Catch exp As Exception
@@ -144,10 +140,10 @@ Public Class clsDAL_LedgerEntry
     End Property
 
     ''' <summary>
-    ''' Element 0 is "-1" with XML in element 1 when the branch exists, else "0". The array returned
-    ''' is the shared field.
+    ''' Element 0 is "-1" with XML in element 1 when the branch exists, else "0".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             DSobj = New DataSet
@@ -174,9 +170,10 @@ Public Class clsDAL_LedgerEntry
 
     ''' <summary>
     ''' Creates the sequence named by strPurpose when it has no current value. Element 1 gets the
-    ''' current value only when CusID differs from it.
+    ''' current value, advanced first when CusID differs from it.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
             With objseq
                 Dim strCurValue As String = .GetCurrentValue(struniqueid, strPurpose, "")
@@ -188,10 +185,13 @@ Public Class clsDAL_LedgerEntry
                 End If
 
                 Dim strNewSeq As String = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' After a fresh creation strCurValue is "", so only an empty CusID takes this
                 ' branch.
                 If CusID = strCurValue Then 'compare Transaction No and Current sequence number
                     .SetNextValue(struniqueid, strCurValue, strPurpose, "", "")
+                    StrLclRet(1) = strCurValue
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNewSeq, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

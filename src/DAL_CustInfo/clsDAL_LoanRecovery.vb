@@ -179,14 +179,9 @@ Public Class clsDAL_LoanRecovery
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Encoded angle brackets are turned back into literal characters before validation.
-            ' Other entities, such as &amp;, are left encoded.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
             ' CBool accepts "True", "False" or numeric text. An empty or other string throws
-            ' InvalidCastException. The returned array replaces StrLclRet, so later methods write
-            ' into that array.
+            ' InvalidCastException. The returned array replaces StrLclRet.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
             Return StrLclRet
         Catch ex As Exception
@@ -208,6 +203,7 @@ Public Class clsDAL_LoanRecovery
     ''' "-1" with the branch rows as XML when the branch is found, "0" otherwise.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             DSobj = New DataSet
@@ -236,6 +232,7 @@ Public Class clsDAL_LoanRecovery
     ''' Keeps the customer ID sequence for strPurpose in step with the submitted ID.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         ' Declaration of variables
         Dim strDBSeq, strNewSeq As String
         Try
@@ -247,11 +244,13 @@ Public Class clsDAL_LoanRecovery
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 strNewSeq = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' This is a plain string comparison, so "0005" and "5" do not match. On a match
-                ' the sequence is set back to its current value and the function ends without a
-                ' Return, so the caller gets Nothing.
+                ' the sequence is set back to its current value, which element 1 returns.
                 If CusID = strDBSeq Then
                     .SetNextValue(struniqueid, strDBSeq, strPurpose, "", "")
+                    StrLclRet(1) = strDBSeq
+                    Return StrLclRet
                 Else
                     ' On a mismatch the sequence moves to the next value, and the stored value is
                     ' read back into element 1.

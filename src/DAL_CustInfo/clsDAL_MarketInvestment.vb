@@ -123,12 +123,8 @@ Public Class clsDAL_MarketInvestment
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Encoded angle brackets are restored before validation. Other entities stay encoded.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
-            ' The returned array replaces StrLclRet, which Fn_sSelBrName and FuncGenCusIDChk write
-            ' into later.
+            ' The returned array replaces StrLclRet.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")
             Return StrLclRet
         Catch ex As Exception
@@ -150,6 +146,7 @@ Public Class clsDAL_MarketInvestment
     ''' "-1" with XML when the branch exists, "0" otherwise.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
 
         Try
             DSobj = New DataSet
@@ -175,6 +172,7 @@ Public Class clsDAL_MarketInvestment
     End Function
 
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         ' Declaration of variables
         Dim strDBSeq, strNewSeq As String
         Try
@@ -185,11 +183,14 @@ Public Class clsDAL_MarketInvestment
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 strNewSeq = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' A string comparison. When the IDs match, the sequence is held at its current
-                ' value and the function returns Nothing. Otherwise it advances and returns the
-                ' stored value in element 1.
+                ' value, which element 1 returns. Otherwise it advances and returns the stored
+                ' value in element 1.
                 If CusID = strDBSeq Then
                     .SetNextValue(struniqueid, strDBSeq, strPurpose, "", "")
+                    StrLclRet(1) = strDBSeq
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNewSeq, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

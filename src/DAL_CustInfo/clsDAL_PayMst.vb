@@ -160,12 +160,7 @@ Public Class clsDAL_PayMst
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only &gt; and &lt; are decoded. Other entities such as &amp; reach the validator
-            ' still encoded.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
-            ' The validator's array replaces the StrLclRet field, so later calls that write into
-            ' StrLclRet write into this array.
+            ' The validator's array replaces the StrLclRet field.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
 
@@ -182,10 +177,10 @@ Public Class clsDAL_PayMst
         End Set
     End Property
     ''' <summary>
-    ''' Slot 1 is meaningful only when slot 0 is "-1". On "0" it keeps whatever an earlier call left
-    ''' in the shared array.
+    ''' Slot 1 is meaningful only when slot 0 is "-1".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -209,6 +204,7 @@ Public Class clsDAL_PayMst
         End Try
     End Function
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             With objseq
@@ -222,13 +218,14 @@ Public Class clsDAL_PayMst
                 End If
                 strNxtVal = .GetNextValue(struniqueid, strPurpose)
 
-                ' The sequence is set back to its current value, and this branch reaches End
-                ' Function without a Return, so the caller gets Nothing.
+                StrLclRet(0) = "-1"
+                ' The sequence is set back to its current value, which slot 1 returns.
                 If CusID = strCurVal Then
                     .SetNextValue(struniqueid, strCurVal, strPurpose)
+                    StrLclRet(1) = strCurVal
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNxtVal, strPurpose)
-                    ' Only slot 1 is written here. Slot 0 keeps its earlier content.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
                 End If

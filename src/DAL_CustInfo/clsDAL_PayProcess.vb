@@ -219,9 +219,6 @@ Public Class clsDAL_PayProcess
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Only &gt; and &lt; are decoded before validation. Other entities stay encoded.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
 
@@ -238,10 +235,10 @@ Public Class clsDAL_PayProcess
         End Set
     End Property
     ''' <summary>
-    ''' Read slot 1 only when slot 0 is "-1". The array is a field, so a "0" result can carry an
-    ''' earlier slot 1.
+    ''' Read slot 1 only when slot 0 is "-1".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -265,6 +262,7 @@ Public Class clsDAL_PayProcess
         End Try
     End Function
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             With objseq
@@ -278,13 +276,15 @@ Public Class clsDAL_PayProcess
                 End If
                 strNxtVal = .GetNextValue(struniqueid, strPurpose)
 
-                ' When CusID equals the current value, the sequence is reset to that value and no
-                ' array is returned, so the result is Nothing.
+                StrLclRet(0) = "-1"
+                ' When CusID equals the current value, the sequence is reset to that value, which
+                ' slot 1 returns.
                 If CusID = strCurVal Then
                     .SetNextValue(struniqueid, strCurVal, strPurpose)
+                    StrLclRet(1) = strCurVal
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNxtVal, strPurpose)
-                    ' Slot 0 is not set, so it holds whatever an earlier call stored.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
                 End If

@@ -17,9 +17,7 @@ Namespace DAL_CustInfo
 ''' <summary>
 ''' Data access for the benefit screens. Each method runs one stored procedure through objTxn and
 ''' returns XML. Working fields such as colParam, DSobj and StrLclRet are class-level and are
-''' overwritten on every call, so an instance serves one call at a time. Fn_sSelBrName and
-''' FuncGenCusIDChk return StrLclRet itself, so the next call changes the array a caller already
-''' holds.
+''' overwritten on every call, so an instance serves one call at a time.
 ''' </summary>
 Public Class clsDAL_PerBenefit
 
@@ -219,10 +217,6 @@ Public Class clsDAL_PerBenefit
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Turns escaped angle brackets back into literal ones before validation, e.g. "a &gt;
-            ' b" becomes "a > b". Other entities such as &amp; stay escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -241,6 +235,7 @@ Public Class clsDAL_PerBenefit
 
 #Region "branch name"
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -271,10 +266,11 @@ Public Class clsDAL_PerBenefit
     ''' <summary>
     ''' If the sequence for strPurpose is missing, it reads as an empty string and is created first.
     ''' strCurrval is not re-read afterwards, so on a fresh sequence only an empty CusID matches. On
-    ''' a match the sequence is set back to that value and the function returns Nothing, so callers
-    ''' must test for Nothing. Otherwise the sequence moves on, and slot 1 gets the value read back.
+    ''' a match the sequence is set back to that value, which slot 1 returns. Otherwise the sequence
+    ''' moves on, and slot 1 gets the value read back.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             Dim strCurrval As String
@@ -285,8 +281,11 @@ Public Class clsDAL_PerBenefit
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
                 strnextval = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 If CusID = strCurrval Then
                     .SetNextValue(struniqueid, strCurrval, strPurpose)
+                    StrLclRet(1) = strCurrval
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strnextval, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

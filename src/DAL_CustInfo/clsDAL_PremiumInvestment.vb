@@ -15,8 +15,7 @@ Imports WELNONO.BRValidation
 Namespace DAL_CustInfo
 ''' <summary>
 ''' Data access for the premium-investment screens. The class-level working fields are overwritten
-''' on each call, and StrLclRet is returned by reference. As a result, one instance serves one call
-''' at a time, and a caller's array changes on the next call.
+''' on each call, so one instance serves one call at a time.
 ''' </summary>
 Public Class clsDAL_PremiumInvestment
 
@@ -130,10 +129,6 @@ Public Class clsDAL_PremiumInvestment
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Turns escaped angle brackets back into literal ones before validation, e.g. "x &lt;
-            ' y" becomes "x < y". &amp; stays escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         Catch ex As Exception
@@ -151,10 +146,10 @@ Public Class clsDAL_PremiumInvestment
 #End Region
 #Region "branch name"
     ''' <summary>
-    ''' Slot 0 is "-1" with XML in slot 1 when the first table has rows, otherwise "0". The array
-    ''' returned is the class-level StrLclRet.
+    ''' Slot 0 is "-1" with XML in slot 1 when the first table has rows, otherwise "0".
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -184,10 +179,11 @@ Public Class clsDAL_PremiumInvestment
 #Region "[fungencusidchk]"
     ''' <summary>
     ''' A missing sequence reads as "" and is created before the next value is taken. If CusID
-    ''' equals the current value, the sequence is set back to it and the function returns Nothing.
+    ''' equals the current value, the sequence is set back to it, which slot 1 returns.
     ''' Otherwise it advances, and slot 1 holds the value read back.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
             Dim strCurrval As String
@@ -198,8 +194,11 @@ Public Class clsDAL_PremiumInvestment
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
                 strnextval = .GetNextValue(struniqueid, strPurpose)
+                StrLclRet(0) = "-1"
                 If CusID = strCurrval Then
                     .SetNextValue(struniqueid, strCurrval, strPurpose)
+                    StrLclRet(1) = strCurrval
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strnextval, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)

@@ -199,11 +199,6 @@ Namespace DAL_CustInfo
             strCrtdBy = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, evUsrId)
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, evDateTime)
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Serialization escapes angle brackets in field values, so these lines give the
-            ' validator raw markup. For example, &lt;b&gt; becomes <b>. Other entities such as
-            ' &amp; stay escaped.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
         End Function
@@ -220,6 +215,7 @@ Namespace DAL_CustInfo
 #Region "Validate Branch Name"
         'Get the BranchName From Master Table
         Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+            Dim StrLclRet(2) As String
             Try
                 DSobj = New DataSet
                 colParam = New Collection
@@ -248,6 +244,7 @@ Namespace DAL_CustInfo
 #End Region
 #Region "Sequence Generator"
         Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+            Dim StrLclRet(2) As String
             Try
                 With objseq
                     Dim MandateIDAct As String = .GetCurrentValue(struniqueid, strPurpose, "")
@@ -257,10 +254,13 @@ Namespace DAL_CustInfo
                         .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                     End If
                     Dim MandateIDGen As String = .GetNextValue(struniqueid, strPurpose, "")
+                    StrLclRet(0) = "-1"
                     ' When the caller already holds the current value, that value is passed to
                     ' SetNextValue instead of the newly drawn one.
                     If CusID = MandateIDAct Then
                         .SetNextValue(struniqueid, MandateIDAct, strPurpose, "", "")
+                        StrLclRet(1) = MandateIDAct
+                        Return StrLclRet
                     Else
                         .SetNextValue(struniqueid, MandateIDGen, strPurpose, "", "")
                         StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

@@ -213,10 +213,6 @@ Public Class clsDAL_SuplBillupdation
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' The dataset XML escapes angle brackets inside values; turning them back hands the
-            ' rule engine the markup as entered. Only &gt; and &lt; are restored.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
             ' CBool accepts "True", "False" or a numeric string; any other text, including an
             ' empty string, throws InvalidCastException.
@@ -262,6 +258,7 @@ Public Class clsDAL_SuplBillupdation
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -274,8 +271,6 @@ Public Class clsDAL_SuplBillupdation
                     StrLclRet(1) = ObjTTdll.FnDSToXML(DSobj)
                     Return StrLclRet
                 Else
-                    ' StrLclRet is a field, so on the "0" paths element 1 still holds whatever an
-                    ' earlier call left there.
                     StrLclRet(0) = "0"
                     Return StrLclRet
                 End If
@@ -293,10 +288,10 @@ Public Class clsDAL_SuplBillupdation
 #Region " Sequence Generation Function "
 
     ''' <summary>
-    ''' Compares a caller-held ID with the sequence counter for strPurpose. Only the mismatch path
-    ''' returns an array.
+    ''' Compares a caller-held ID with the sequence counter for strPurpose.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Dim StrCurrValue As String
         Dim StrNextValue As String
         Try
@@ -308,11 +303,14 @@ Public Class clsDAL_SuplBillupdation
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 StrNextValue = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' When the caller's ID equals the current value, the counter is written back with
                 ' that same value. Otherwise the next value is stored and the new current value is
                 ' returned in element 1.
                 If CusID = StrCurrValue Then
                     .SetNextValue(struniqueid, StrCurrValue, strPurpose, "", "")
+                    StrLclRet(1) = StrCurrValue
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, StrNextValue, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

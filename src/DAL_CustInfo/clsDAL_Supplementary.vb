@@ -198,13 +198,12 @@ Public Class clsDAL_Supplementary
 #Region " Function FnPayBillPost "
 
     ''' <summary>
-    ''' Posts the pay bill for a branch and period as user StrUsrId. The result is written to the
-    ''' StrLclRet field, not the local StrRet.
+    ''' Posts the pay bill for a branch and period as user StrUsrId.
     ''' </summary>
     Public Function FnPayBillPost(ByVal uniqueid As String, ByVal StrbrID As String, ByVal StrMnth As String, _
                                   ByVal StrYr As String, ByVal StrDate As String, ByVal StrUsrId As String) As String()
 
-        Dim StrRet(2) As String
+        Dim StrLclRet(2) As String
         Dim objLclTxn As New TTDataAccess.FRW.TTDataAccess.DAComCon
         Try
 
@@ -245,10 +244,10 @@ Public Class clsDAL_Supplementary
 
                     End If
 
+                Else
+                    StrLclRet(0) = "0"
                 End If
             Else
-                ' When the table exists but has no rows, element 0 keeps whatever the previous
-                ' call set.
                 StrLclRet(0) = "0"
             End If
 
@@ -377,10 +376,6 @@ Public Class clsDAL_Supplementary
             strCrtdDtTime = objTHEMEPROCBSGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' The dataset XML escapes angle brackets inside values; turning them back hands the
-            ' rule engine the markup as entered. Only &gt; and &lt; are restored.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
 
             ' CBool accepts "True", "False" or a numeric string; any other text, including an
             ' empty string, throws InvalidCastException.
@@ -426,6 +421,7 @@ Public Class clsDAL_Supplementary
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -438,8 +434,6 @@ Public Class clsDAL_Supplementary
                     StrLclRet(1) = ObjTTdll.FnDSToXML(DSobj)
                     Return StrLclRet
                 Else
-                    ' StrLclRet is a field, so on the "0" paths element 1 still holds whatever an
-                    ' earlier call left there.
                     StrLclRet(0) = "0"
                     Return StrLclRet
                 End If
@@ -457,10 +451,10 @@ Public Class clsDAL_Supplementary
 #Region " Sequence Generation Function "
 
     ''' <summary>
-    ''' Compares a caller-held ID with the sequence counter for strPurpose. Only the mismatch path
-    ''' returns an array.
+    ''' Compares a caller-held ID with the sequence counter for strPurpose.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Dim StrCurrValue As String
         Dim StrNextValue As String
         Try
@@ -472,11 +466,14 @@ Public Class clsDAL_Supplementary
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
                 StrNextValue = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' When the caller's ID equals the current value, the counter is written back with
                 ' that same value. Otherwise the next value is stored and the new current value is
                 ' returned in element 1.
                 If CusID = StrCurrValue Then
                     .SetNextValue(struniqueid, StrCurrValue, strPurpose, "", "")
+                    StrLclRet(1) = StrCurrValue
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, StrNextValue, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")

@@ -165,9 +165,10 @@ Public Class clsDAL_SurrenderLev
 
     ''' <summary>
     ''' Element 0 is "-1" when the first row's Msg column is "-1", and "0" for any other Msg value
-    ''' or when no table comes back.
+    ''' or when no row comes back.
     ''' </summary>
     Public Function FnPayBillPost(ByVal uniqueid As String, ByVal StrbrID As String, ByVal StrMnth As String, ByVal StrYr As String, ByVal StrDate As String, ByVal StrUsrId As String) As String()
+        Dim StrLclRet(2) As String
         Dim chCreConObj As TTDataAccess.FRW.TTDataAccess.DAComCon
         Dim blnRetValue As Boolean
         Try
@@ -199,6 +200,8 @@ Public Class clsDAL_SurrenderLev
                     Else
                         StrLclRet(0) = "0"
                     End If
+                Else
+                    StrLclRet(0) = "0"
                 End If
             Else
                 StrLclRet(0) = "0"
@@ -310,11 +313,6 @@ Public Class clsDAL_SurrenderLev
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            ' Turns escaped angle brackets back into literal ones so the validator receives
-            ' markup, not entity text. Any literal "&gt;" or "&lt;" inside data values is
-            ' converted as well.
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, AllowOverride, ScrXmlCaption, strCrtdDtTime, strCrtdBy)
             Return StrLclRet
 
@@ -337,6 +335,7 @@ Public Class clsDAL_SurrenderLev
     ''' Returns "-1" with the branch XML in element 1 when a row is found, and "0" otherwise.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         'Function to execute query with the input value and return a dataset of values
         Try
 
@@ -367,6 +366,7 @@ Public Class clsDAL_SurrenderLev
     ''' Checks a customer ID against the sequence kept for strPurpose.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Dim strNextSeq As String
         Dim strNxtSeq As String
         Try
@@ -379,13 +379,15 @@ Public Class clsDAL_SurrenderLev
                 End If
 
                 strNextSeq = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' CusID is compared with the value read before GetNextValue, not with strNextSeq.
                 If CusID = strNxtSeq Then
                     .SetNextValue(struniqueid, strNxtSeq, strPurpose, "", "")
+                    StrLclRet(1) = strNxtSeq
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNextSeq, strPurpose, "", "")
                     ' On a mismatch, the current value after the update is returned in element 1.
-                    ' Element 0 is not set on this path.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")
                     Return StrLclRet
                 End If

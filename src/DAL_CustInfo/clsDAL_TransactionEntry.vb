@@ -120,6 +120,7 @@ Public Class clsDAL_TransactionEntry
     'Objective:    Select the Base Branch Names
     '<summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         Try
             DSobj = New DataSet
             colParam = New Collection
@@ -148,6 +149,7 @@ Public Class clsDAL_TransactionEntry
     'Objective:    To get the customer id based upon the counter chk
     '<summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Try
 
 
@@ -161,8 +163,11 @@ Public Class clsDAL_TransactionEntry
                 ' The next value is fetched before the comparison, so both branches below write
                 ' the sequence back.
                 Dim strNext As String = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 If (CusID = strCurrVal) Then
                     .SetNextValue(struniqueid, strCurrVal, strPurpose, "", "")
+                    StrLclRet(1) = strCurrVal
+                    Return StrLclRet
                 Else
                     ' When the caller's id differs from the current value, the fetched value is
                     ' stored and the resulting current value is returned in slot 1.
@@ -227,11 +232,7 @@ Public Class clsDAL_TransactionEntry
             strCrtdBy = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evUsrId")
             strCrtdDtTime = objWELNONOGEN.FnRtnEntColValue(colnEntVar, "evDateTime")
 
-            ' The rule engine receives the data as XML with &gt; and &lt; turned back into > and
-            ' <, so this must follow serialisation.
             strxmlstring = ObjTTdll.FnDSToXML(ds)
-            strxmlstring = Replace(strxmlstring, "&gt;", ">")
-            strxmlstring = Replace(strxmlstring, "&lt;", "<")
             ' AllowOverride must be text that CBool accepts, such as "True", "False" or a number.
             ' The ScrXmlCaption argument, not the property, is passed on.
             StrLclRet = objBr.FnBrValidation(strscreen, strxmlstring, mode, struniqueid, strlang, CBool(AllowOverride), ScrXmlCaption, strCrtdDtTime, strCrtdBy, "", "")

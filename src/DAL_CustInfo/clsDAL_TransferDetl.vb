@@ -209,6 +209,7 @@ Public Class clsDAL_TransferDetl
     ''' Returns "-1" with the branch XML in element 1 when a row is found, and "0" otherwise.
     ''' </summary>
     Public Function Fn_sSelBrName(ByVal struniqueid As String, ByVal strBrID As String) As String()
+        Dim StrLclRet(2) As String
         'Function to execute query with the input value and return a dataset of values
         Try
 
@@ -239,6 +240,7 @@ Public Class clsDAL_TransferDetl
     ''' Checks a customer ID against the sequence kept for strPurpose.
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
+        Dim StrLclRet(2) As String
         Dim strNextSeq As String
         Dim strNxtSeq As String
         Try
@@ -251,13 +253,15 @@ Public Class clsDAL_TransferDetl
                 End If
 
                 strNextSeq = .GetNextValue(struniqueid, strPurpose, "")
+                StrLclRet(0) = "-1"
                 ' CusID is compared with the value read before GetNextValue, not with strNextSeq.
                 If CusID = strNxtSeq Then
                     .SetNextValue(struniqueid, strNxtSeq, strPurpose, "", "")
+                    StrLclRet(1) = strNxtSeq
+                    Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNextSeq, strPurpose, "", "")
                     ' On a mismatch, the current value after the update is returned in element 1.
-                    ' Element 0 is not set on this path.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")
                     Return StrLclRet
                 End If

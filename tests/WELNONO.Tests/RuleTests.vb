@@ -19,6 +19,7 @@ Public Class RuleTests
         Dim strPass = New clsDAL_LoanMaster().FnCheckChildApprvl(strKey, Request("en", "<Loan><EmpNo>E1</EmpNo><Amount>500</Amount></Loan><Loan><EmpNo>E2</EmpNo></Loan>"), "False")
         Assert.Equal("-1", strPass(0))
         Assert.Equal("", strPass(1))
+        Assert.Equal("-1", New clsDAL_Supplementary().FnCheckChildApprvl(strKey, Request("en", "<Loan><EmpNo>E1 &lt; E2</EmpNo><Amount>500</Amount></Loan>"), "False")(0))
         Dim strFail = New clsDAL_HouseLoan().FnCheckChildApprvl(strKey, Request("en", "<Loan><EmpNo>E1</EmpNo><Amount>500</Amount></Loan><Loan><Amount>x</Amount></Loan>"), "False", "House loan")
         Assert.Equal("0", strFail(0))
         Assert.Equal("<ERRMSG>House loan: Employee number is required</ERRMSG><ERRMSG>House loan: Amount must be a number</ERRMSG>", strFail(1))

@@ -79,7 +79,9 @@ Public Class RunTests
         Assert.Equal("-1", New clsDAL_Supplementary().FnChkAcctID(strKey, "11", "2026", "B001", "2026-11-30")(0))
         Assert.Equal("-1", New clsDAL_SurrenderLev().FnChkAcctID(strKey, "11", "2026", "B001", "2026-11-30")(0))
         Assert.Equal("-1", New clsDAL_SurrenderLev().FnPayBillPost(strKey, "B001", "11", "2026", "2026-11-30", "U1")(0))
-        Assert.Equal("0", New clsDAL_Supplementary().FnPayBillPost(strKey, "B001", "11", "2026", "2026-11-30", "U1")(0))
+        Dim objSupl As New clsDAL_Supplementary()
+        objSupl.Fn_sSelBrName(strKey, "B001")
+        Assert.Equal({"0", Nothing, Nothing}, objSupl.FnPayBillPost(strKey, "B001", "11", "2026", "2026-11-30", "U1"))
         Assert.Equal("-1", objFas.FnPayBillPost(strKey, "B001", "11", "2026", "SupPos", "2026-11-30", "U1")(0))
         Assert.Equal("0", objFas.FnPayBillPost(strKey, "B001", "11", "2026", "SupPos", "2026-11-30", "U1")(0))
     End Sub

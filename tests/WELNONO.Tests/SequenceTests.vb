@@ -11,8 +11,12 @@ Public Class SequenceTests
     Public Sub FirstCall_SetsUpAndAdvances_ThenAdvancesByStep()
         Dim strKey = Connect()
         Dim objDal As New clsDAL_TransactionEntry()
-        Assert.Equal("1", objDal.FuncGenCusIDChk(strKey, "new", "TSTA")(1))
+        objDal.Fn_sSelBrName(strKey, "B999")
+        Dim strFirst = objDal.FuncGenCusIDChk(strKey, "new", "TSTA")
+        Assert.Equal({"-1", "1", Nothing}, strFirst)
         Assert.Equal("2", New clsDAL_LoanMaster().FuncGenCusIDChk(strKey, "new", "TSTA")(1))
+        objDal.FuncGenCusIDChk(strKey, "new", "TSTA")
+        Assert.Equal("1", strFirst(1))
     End Sub
 
     <Fact>
@@ -20,7 +24,7 @@ Public Class SequenceTests
         Dim strKey = Connect()
         Dim objDal As New clsDAL_MedBenefit()
         Assert.Equal("1", objDal.FuncGenCusIDChk(strKey, "new", "TSTB")(1))
-        Assert.Null(objDal.FuncGenCusIDChk(strKey, "1", "TSTB"))
+        Assert.Equal({"-1", "1", Nothing}, objDal.FuncGenCusIDChk(strKey, "1", "TSTB"))
         Assert.Equal("1", New DAComCon_SeqCreator().GetCurrentValue(strKey, "TSTB"))
     End Sub
 
