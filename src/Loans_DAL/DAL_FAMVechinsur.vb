@@ -77,6 +77,7 @@ Public Class DAL_FAMVechinsur
     Public Function FnSAM_sDSAChkExists(ByVal strUniqueID As String, ByVal strBRXML As String) As String()
         ' Runs SAM_sDSAChkExists with strBRXML as @p_strXML. Result is the number of agents that
         ' it finds: "0" gives "-1" in element 0; otherwise "0", with the agents as XML in element 1.
+        Dim StrLclRet(2) As String
         Dim dsret As DataSet
         Dim Result As String
         Try
