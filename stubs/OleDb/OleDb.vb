@@ -128,8 +128,7 @@ Namespace System.Data.OleDb
                 Dim term = item.Groups(1).Value
                 If term = "*" Then
                     For Each column As DataColumn In sheet.Columns
-                        Dim c = column
-                        AddColumn(result, sources, column.ColumnName, Function(r) r(c))
+                        AddColumn(result, sources, column.ColumnName, Function(r) r(column))
                     Next
                 ElseIf term.StartsWith("[") Then
                     Dim c = SheetColumn(sheet, term)
