@@ -1,5 +1,5 @@
 Imports System.Data
-Imports system.security.Principal
+Imports System.Security.Principal
 Imports TTDataAccess.FRW.TTDataAccess
 
 Namespace DALCommon

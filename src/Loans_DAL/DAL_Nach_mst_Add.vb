@@ -26,9 +26,9 @@ Public Class DAL_Nach_mst_Add
     Private _ScrXmlCaption As String
     Dim Result As Integer
     Private strerrmsg As String
-    Private StrLclRet() As String = New String(2) {}
-    Private strUnAuth() As String = New String(2) {}
-    Private StrRet() As String = New String(2) {}
+    Private StrLclRet(2) As String
+    Private strUnAuth(2) As String
+    Private StrRet(2) As String
     Private strscreen As String
     Private strCrtdBy As String
     Private strCrtdDt As String
@@ -93,8 +93,8 @@ Public Class DAL_Nach_mst_Add
 #End Region
 
 
-#Region "Check for BusinessValidation ID"
-    'Purpose:Check for BusinessValidation ID
+#Region "Check for Branch ID"
+    'Purpose:Check for Branch ID
     Public Function FnSAM_sChkBrid(ByVal strUniqueID As String, ByVal strBRXML As String) As String()
         Try
             colParam = New Collection

@@ -97,12 +97,12 @@ Namespace CUS.DAL
         ''' fragment. A missing tag throws NullReferenceException.
         ''' </summary>
         Function SetTagValue(ByVal XMLStr As String, ByVal TagName As String, ByVal value As String) As String
-            Dim x As New XmlDocument
-            x.LoadXml(XMLStr)
-            Dim nod1 As XmlElement
-            nod1 = x.GetElementsByTagName(TagName).Item(0)
-            nod1.InnerXml = value
-            Return (x.InnerXml)
+            Dim xmlDoc As New XmlDocument
+            xmlDoc.LoadXml(XMLStr)
+            Dim nodeElement As XmlElement
+            nodeElement = xmlDoc.GetElementsByTagName(TagName).Item(0)
+            nodeElement.InnerXml = value
+            Return xmlDoc.InnerXml
         End Function
 
         ''' <summary>
@@ -113,7 +113,7 @@ Namespace CUS.DAL
             Dim doc As New XmlDocument
             doc.LoadXml(Str)
             Dim list As XmlNodeList = doc.GetElementsByTagName(TagName)
-            If list.Count > 0 Then Return (list(0).InnerXml) Else Return ("")
+            If list.Count > 0 Then Return list(0).InnerXml Else Return ""
         End Function
 
     End Class

@@ -73,10 +73,10 @@ Namespace CUS.DAL
         ''' </summary>
         Public Function FuncGetAssets(ByVal UniqueId As String) As String
             Try
-                Dim dsOrg As DataSet
-                dsOrg = New DataSet
-                dsOrg = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMAssets")
-                StrRetValue = ObjTTdll.FnDSToXML(dsOrg)
+                Dim dsAssets As DataSet
+                dsAssets = New DataSet
+                dsAssets = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMAssets")
+                StrRetValue = ObjTTdll.FnDSToXML(dsAssets)
 
                 Return StrRetValue
 
@@ -92,10 +92,10 @@ Namespace CUS.DAL
         ''' </summary>
         Public Function FuncGetConstituents(ByVal UniqueId As String) As String
             Try
-                Dim dsSHR As DataSet
-                dsSHR = New DataSet
-                dsSHR = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMConstituents")
-                StrRetValue = ObjTTdll.FnDSToXML(dsSHR)
+                Dim dsConstituents As DataSet
+                dsConstituents = New DataSet
+                dsConstituents = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMConstituents")
+                StrRetValue = ObjTTdll.FnDSToXML(dsConstituents)
 
                 Return StrRetValue
 
@@ -111,10 +111,10 @@ Namespace CUS.DAL
         ''' </summary>
         Public Function FuncGetConstitution(ByVal UniqueId As String) As String
             Try
-                Dim dsGUA As DataSet
-                dsGUA = New DataSet
-                dsGUA = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMConstitution")
-                StrRetValue = ObjTTdll.FnDSToXML(dsGUA)
+                Dim dsConstitution As DataSet
+                dsConstitution = New DataSet
+                dsConstitution = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMConstitution")
+                StrRetValue = ObjTTdll.FnDSToXML(dsConstitution)
 
                 Return StrRetValue
 
@@ -130,10 +130,10 @@ Namespace CUS.DAL
         ''' </summary>
         Public Function FuncGetIdentities(ByVal UniqueId As String) As String
             Try
-                Dim dsMEM As DataSet
-                dsMEM = New DataSet
-                dsMEM = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIdentities")
-                StrRetValue = ObjTTdll.FnDSToXML(dsMEM)
+                Dim dsIdentities As DataSet
+                dsIdentities = New DataSet
+                dsIdentities = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIdentities")
+                StrRetValue = ObjTTdll.FnDSToXML(dsIdentities)
 
                 Return StrRetValue
 
@@ -149,10 +149,10 @@ Namespace CUS.DAL
         ''' </summary>
         Public Function FuncPrefInvestments(ByVal UniqueId As String) As String
             Try
-                Dim dsTRU As DataSet
-                dsTRU = New DataSet
-                dsTRU = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMPrefInvestments")
-                StrRetValue = ObjTTdll.FnDSToXML(dsTRU)
+                Dim dsPrefInvestments As DataSet
+                dsPrefInvestments = New DataSet
+                dsPrefInvestments = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMPrefInvestments")
+                StrRetValue = ObjTTdll.FnDSToXML(dsPrefInvestments)
 
                 Return StrRetValue
 
@@ -203,15 +203,15 @@ Namespace CUS.DAL
         Public Function FuncIsMemHasLienMarked(ByVal UniqueId As String, ByVal MemberNo As String) As String()
 
             Try
-                Dim dsDeposits As DataSet
-                dsDeposits = New DataSet
+                Dim dsLien As DataSet
+                dsLien = New DataSet
                 Dim colParam, colparamname As Collection
                 colParam = New Collection
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(MemberNo)
-                dsDeposits = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIsMemHasLienMarked", colParam)
-                Return FnRtnRows(dsDeposits)
+                dsLien = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIsMemHasLienMarked", colParam)
+                Return FnRtnRows(dsLien)
             Catch ex As Exception
                 Throw
             Finally
@@ -221,15 +221,15 @@ Namespace CUS.DAL
         Public Function FuncSetLienDetl(ByVal UniqueId As String, ByVal MemberNo As String) As String()
 
             Try
-                Dim dsTotAcctBal As DataSet
-                dsTotAcctBal = New DataSet
+                Dim dsLien As DataSet
+                dsLien = New DataSet
                 Dim colParam, colparamname As Collection
                 colParam = New Collection
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(MemberNo)
-                dsTotAcctBal = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMSetLienDetl", colParam)
-                Return FnRtnRows(dsTotAcctBal)
+                dsLien = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMSetLienDetl", colParam)
+                Return FnRtnRows(dsLien)
             Catch ex As Exception
                 Throw
             Finally
@@ -240,15 +240,15 @@ Namespace CUS.DAL
         Public Function FuncClearLienDetl(ByVal UniqueId As String, ByVal MemberNo As String) As String()
 
             Try
-                Dim dsTotAcctBal As DataSet
-                dsTotAcctBal = New DataSet
+                Dim dsLien As DataSet
+                dsLien = New DataSet
                 Dim colParam, colparamname As Collection
                 colParam = New Collection
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(MemberNo)
-                dsTotAcctBal = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMClearLienDetl", colParam)
-                Return FnRtnRows(dsTotAcctBal)
+                dsLien = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMClearLienDetl", colParam)
+                Return FnRtnRows(dsLien)
             Catch ex As Exception
                 Throw
             Finally
@@ -258,15 +258,15 @@ Namespace CUS.DAL
         Public Function FuncIsDirector(ByVal UniqueId As String, ByVal CustomerId As String) As String()
 
             Try
-                Dim dsTotAcctBal As DataSet
-                dsTotAcctBal = New DataSet
+                Dim dsDirector As DataSet
+                dsDirector = New DataSet
                 Dim colParam, colparamname As Collection
                 colParam = New Collection
                 colparamname = New Collection
                 colparamname.Add("@p_MemberNo")
                 colParam.Add(CustomerId)
-                dsTotAcctBal = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIsDirector", colParam)
-                Return FnRtnRows(dsTotAcctBal)
+                dsDirector = objDB.FuncSPRtnDS(UniqueId, "CUS_sCOMIsDirector", colParam)
+                Return FnRtnRows(dsDirector)
             Catch ex As Exception
                 Throw
             Finally

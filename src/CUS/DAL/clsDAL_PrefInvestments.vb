@@ -96,7 +96,7 @@ Namespace CUS.DAL
         End Function
 #End Region
 
-#Region "[BRANCH Validation]"
+#Region "ScrXmlSchema"
         Public Property ScrXmlSchema() As String
             Get
                 Return _ScrXmlSchema
@@ -128,16 +128,13 @@ Namespace CUS.DAL
         Public Function GetTagValue(ByVal Str As String, ByVal TagName As String) As String
             ' Returns the InnerXml of the first match, so entities stay escaped: "<n>a &amp;
             ' b</n>" gives "a &amp; b". A missing tag and an empty element both give "".
-            Dim xml As String
-
             Dim xmldoc As New XmlDocument
             xmldoc.XmlResolver = Nothing
             xmldoc.LoadXml(Str)
             Dim xmlNods As XmlNodeList
             xmlNods = xmldoc.GetElementsByTagName(TagName)
             If xmlNods.Count > 0 Then
-                xml = xmlNods.Item(0).InnerXml
-                Return xml
+                Return xmlNods.Item(0).InnerXml
             End If
             Return "" 'if it is empty string
 

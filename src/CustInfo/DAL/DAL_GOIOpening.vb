@@ -1,4 +1,4 @@
-Imports System.data.SqlClient
+Imports System.Data.SqlClient
 Imports System.Data
 Imports TTDataAccess.FRW.TTDataAccess
 

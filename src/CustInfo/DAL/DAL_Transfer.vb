@@ -17,7 +17,7 @@ Imports TTEntity1 = WELNONOFRW.FRW.Entity.Properties
 Imports ttCollxn = WELNONOFRW.FRW.TTCollections
 Imports WELNONOFRW.FRW
 Imports TTXMLMessage = WELNONOFRW.FRW.TTXMLMessage
-Imports LiveIntersect = WELNONOFRW.FRW.TTStringManipulation
+Imports TTStrManipulation = WELNONOFRW.FRW.TTStringManipulation
 Imports INTComCon = WELNONOFRW.FRW.TTInterfaceCommon
 Imports TTQryExe = WELNONOFRW.FRW.TTQryExec.queryexecution
 Imports BNK_gen = WELNONO.WELNONOGEN
