@@ -159,7 +159,7 @@ Public Class ClsDal_DivCalc
 
         Try
 
-            Dim strlclResult As String() = New String(2) {}
+            Dim strlclResult(2) As String
             colparamName = New Collection
             colParam = New Collection
             colParam.Add(StrCheckSum)

@@ -155,7 +155,7 @@ Namespace DAL_CustInfo
                         ' On success the reader is already closed. Disposing here also releases it
                         ' when the copy or the connection string lookup throws.
                         If dataread IsNot Nothing Then
-                            DirectCast(dataread, IDisposable).Dispose()
+                            dataread.Dispose()
                         End If
                     End Try
 
@@ -163,14 +163,14 @@ Namespace DAL_CustInfo
                     connstr.Close()
 
                     If (p_Result >= 1) Or (p_Result = -1) Then
-                        StrLclRet(0) = -1
+                        StrLclRet(0) = "-1"
                     Else
-                        StrLclRet(0) = 0
+                        StrLclRet(0) = "0"
                         intResult = 0
                     End If
                     Return StrLclRet
                 Else
-                    StrLclRet(0) = 0
+                    StrLclRet(0) = "0"
                     Return StrLclRet
                 End If
             Catch
@@ -196,13 +196,13 @@ Namespace DAL_CustInfo
                 ' No table and an empty table both give "-1", with element 1 left as Nothing.
                 If DSObj.Tables.Count > 0 Then
                     If DSObj.Tables(0).Rows.Count > 0 Then
-                        StrRet(0) = 0
+                        StrRet(0) = "0"
                         StrRet(1) = objTheDll.FnDSToXML(DSObj)
                     Else
-                        StrRet(0) = -1
+                        StrRet(0) = "-1"
                     End If
                 Else
-                    StrRet(0) = -1
+                    StrRet(0) = "-1"
                 End If
 
                 Return StrRet

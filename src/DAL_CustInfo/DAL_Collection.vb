@@ -156,7 +156,7 @@ Namespace DAL_CustInfo
                         ' On success the reader is already closed. Disposing here also releases it
                         ' when the copy or the connection string lookup throws.
                         If dataread IsNot Nothing Then
-                            DirectCast(dataread, IDisposable).Dispose()
+                            dataread.Dispose()
                         End If
                     End Try
 
@@ -165,14 +165,14 @@ Namespace DAL_CustInfo
 
                     ' Only -1 or a positive value gives "-1". Any other value gives "0".
                     If (p_Result >= 1) Or (p_Result = -1) Then
-                        StrLclRet(0) = -1
+                        StrLclRet(0) = "-1"
                     Else
-                        StrLclRet(0) = 0
+                        StrLclRet(0) = "0"
                         intResult = 0
                     End If
                     Return StrLclRet
                 Else
-                    StrLclRet(0) = 0
+                    StrLclRet(0) = "0"
                     Return StrLclRet
                 End If
             Catch

@@ -8,7 +8,7 @@ Imports WELNONOFRW.Utils
 Imports WELNONO.DAL_WELNONO
 Imports WELNONOFRW.FRW.TTErrorHandler
 Imports System.Resources
-Imports TTDataACcess.FRW.TTDataAccess
+Imports TTDataAccess.FRW.TTDataAccess
 Imports WELNONOFRW.FRW.TTDeveloper
 Imports WELNONOFRW.FRW.TTDeveloper.StrManip
 Imports WELNONOFRW.FRW.TTXMLMessage
@@ -220,7 +220,7 @@ Public Class clsDAL_MedBenefit
                 ' treats Nothing as "". The sequence for strPurpose is then initialised before its
                 ' first use.
                 If SCurVal = "" Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, CShort(1), CShort(1), "100000")
+                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
 
                 ' Fetched before the comparison, so it is read on every call, whichever branch
@@ -460,7 +460,7 @@ Public Class clsDAL_MonBenefit
                 Dim SCurVal = .GetCurrentValue(struniqueid, strPurpose)
 
                 If SCurVal = "" Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, CShort(1), CShort(1), "100000")
+                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
 
                 Dim strnewCurval = .GetNextValue(struniqueid, strPurpose)

@@ -215,7 +215,7 @@ Public Class DAL_CustomerMob_Upt
                 DSobj.Tables(4).TableName = "TBLCONTROL"
                 DSobj.Tables(5).TableName = "CUS_tAcctCharges"
             End If
-            Return ObjTTdll.FnDSToXML((DSobj))
+            Return ObjTTdll.FnDSToXML(DSobj)
         Catch ex As Exception
             Throw
         End Try

@@ -120,7 +120,7 @@ Public Class DAL_Enquire
                     End If
                 End Try
                 cnExcel.Close()
-                If CInt(p_Result) >= 1 Or p_Result = -1 Then
+                If p_Result >= 1 Or p_Result = -1 Then
                     StrLclRet(0) = "-1"
                 Else
                     StrLclRet(0) = "0"

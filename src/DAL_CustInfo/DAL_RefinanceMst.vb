@@ -25,8 +25,8 @@ Namespace DAL_CustInfo
         Dim p_Result As Integer
         Dim dataread As SqlDataReader
         Dim intResult As Integer
-        Private StrRet() As String = New String(2) {}
-        Private StrLclRet() As String = New String(2) {}
+        Private StrRet(2) As String
+        Private StrLclRet(2) As String
         Dim intRet As Integer
         Dim DSObj As DataSet
         Private colParam As Collection

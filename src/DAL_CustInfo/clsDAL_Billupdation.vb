@@ -257,7 +257,7 @@ Public Class clsDAL_Billupdation
                 ' An empty current value means the sequence has not been set up, so it is seeded
                 ' with these arguments first.
                 If strcusid = "" Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, CDec(1), CDec(1), "100000")
+                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
 
                 ' The next value is fetched before the comparison but is used only in the Else

@@ -222,7 +222,7 @@ Public Class clsDAL_BrMaster
                 ' An empty current value means the sequence is seeded with these arguments before
                 ' use.
                 If strcusid = "" Then
-                    .InitializeSeqProperties(struniqueid, strPurpose, CDec(1), CDec(1), "100000")
+                    .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
 
                 ' Fetched on both paths, but used only when CusID does not match.

@@ -37,11 +37,11 @@ Public Class clsDAL_DAdetails
     Dim strerrmsg As String
     Dim objxml As New clsXMLMessage
     ''' <summary>
-    ''' StrLclRet and the other fields are shared by every call on one instance. New String(2) gives
-    ''' three slots, indexes 0 to 2.
+    ''' StrLclRet and the other fields are shared by every call on one instance. An upper bound of 2
+    ''' gives three slots, indexes 0 to 2.
     ''' </summary>
-    Dim StrLclRet() As String = New String(2) {}
-    Dim StrLclRtn() As String = New String(2) {}
+    Dim StrLclRet(2) As String
+    Dim StrLclRtn(2) As String
     Dim intResult As Integer
     Dim dsup As New DataSet
     Dim strscreen As String
@@ -59,7 +59,7 @@ Public Class clsDAL_DAdetails
 
 
     Dim strlang As String
-    Dim StrRet() As String = New String(2) {}
+    Dim StrRet(2) As String
     Dim mode As String
     Dim objBr As New WELNONO.BRValidation.ClsBRValidation
     Dim strCrtdDtTime As String

@@ -42,11 +42,11 @@ Public Class clsDAL_Depreciation
     Dim strerrmsg As String
     Dim objxml As New clsXMLMessage
     ''' <summary>
-    ''' These fields are shared by every call on one instance. New String(2) gives three slots,
+    ''' These fields are shared by every call on one instance. An upper bound of 2 gives three slots,
     ''' indexes 0 to 2.
     ''' </summary>
-    Dim StrLclRet() As String = New String(2) {}
-    Dim StrLclRtn() As String = New String(2) {}
+    Dim StrLclRet(2) As String
+    Dim StrLclRtn(2) As String
     Dim intResult As Integer
     Dim dsup As New DataSet
     Dim strXmlText As String
@@ -65,7 +65,7 @@ Public Class clsDAL_Depreciation
 
 
     Dim strlang As String
-    Dim StrRet() As String = New String(2) {}
+    Dim StrRet(2) As String
     Dim mode As String
     Dim objBr As New WELNONO.BRValidation.ClsBRValidation
     Dim strCrtdDtTime As String
@@ -129,7 +129,7 @@ Public Class clsDAL_Depreciation
     ''' strResult is local, so each call gets a fresh array.
     ''' </summary>
     Public Function FnFetchBasic(ByVal strUnqID As String, ByVal StrBrId As String, ByVal strPrdId As String, ByVal StrAcctId As String) As String()
-        Dim strResult() As String = New String(2) {}
+        Dim strResult(2) As String
         Try
 
             colparamname = New Collection

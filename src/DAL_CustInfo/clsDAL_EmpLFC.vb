@@ -66,14 +66,14 @@ Public Class clsDAL_EmpLFC
             BlnRet = objTTDAComCon.FuncCreateConnection(Nothing, Nothing)
             colParam = New Collection
             colparamname = New Collection
-            colparamname.Add("@p_Empno", Nothing, Nothing, Nothing)
-            colparamname.Add("@p_Lvtype", Nothing, Nothing, Nothing)
-            colparamname.Add("@P_LvDate", Nothing, Nothing, Nothing)
+            colparamname.Add("@p_Empno")
+            colparamname.Add("@p_Lvtype")
+            colparamname.Add("@P_LvDate")
             ' Only colParam reaches the procedure, so the order employee, leave type, date must
             ' match its parameters.
-            colParam.Add(Empno, Nothing, Nothing, Nothing)
-            colParam.Add(Lvtype, Nothing, Nothing, Nothing)
-            colParam.Add(Lvdate, Nothing, Nothing, Nothing)
+            colParam.Add(Empno)
+            colParam.Add(Lvtype)
+            colParam.Add(Lvdate)
             DSobj = New DataSet
             DSobj = objTTDAComCon.FuncSPRtnDS(uniqueid, "Emp_sIndLvBalnDetl", colParam)
             ' The table count is checked first so that Tables(0) cannot throw when no result set
@@ -121,8 +121,8 @@ Public Class clsDAL_EmpLFC
         Try
             colParam = New Collection
             ' The procedure gets these values by position: EmpID, then BfID.
-            colParam.Add(EmpID, Nothing, Nothing, Nothing)
-            colParam.Add(BfID, Nothing, Nothing, Nothing)
+            colParam.Add(EmpID)
+            colParam.Add(BfID)
             DSobj = New DataSet
             DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sFetchIncreDetl", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -147,8 +147,8 @@ Public Class clsDAL_EmpLFC
         Dim StrLclRtns(2) As String
         Try
             colParam = New Collection
-            colParam.Add(EmpID, Nothing, Nothing, Nothing)
-            colParam.Add(BfID, Nothing, Nothing, Nothing)
+            colParam.Add(EmpID)
+            colParam.Add(BfID)
             DSobj = New DataSet
             DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sFetchBFDetails", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -174,10 +174,10 @@ Public Class clsDAL_EmpLFC
     ''' </summary>
     Public Function FuncCUS_sSelCheckSum(ByVal uniqueid As String, ByVal StrCheckSum As String, ByVal cusid As String) As String()
         Try
-            Dim StrLclRtns As String() = New String(2) {}
+            Dim StrLclRtns(2) As String
             colParam = New Collection
-            colParam.Add(StrCheckSum, Nothing, Nothing, Nothing)
-            colParam.Add(cusid, Nothing, Nothing, Nothing)
+            colParam.Add(StrCheckSum)
+            colParam.Add(cusid)
             DSobj = New DataSet
             DSobj = objTxn.FuncSPRtnDS(uniqueid, "CUS_sSelCheckSum", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -235,7 +235,7 @@ Public Class clsDAL_EmpLFC
         Try
             DSobj = New DataSet
             colParam = New Collection
-            colParam.Add(strBrID, Nothing, Nothing, Nothing)
+            colParam.Add(strBrID)
             DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
             If DSobj.Tables.Count <> 0 Then
                 If DSobj.Tables(0).Rows.Count <> 0 Then

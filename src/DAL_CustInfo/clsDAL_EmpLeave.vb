@@ -66,15 +66,15 @@ Public Class clsDAL_EmpLeave
             BlnRet = objTTDAComCon.FuncCreateConnection(Nothing, Nothing)
             colParam = New Collection
             colparamname = New Collection
-            colparamname.Add("@p_Empno", Nothing, Nothing, Nothing)
-            colparamname.Add("@p_Lvtype", Nothing, Nothing, Nothing)
-            colparamname.Add("@P_LvDate", Nothing, Nothing, Nothing)
+            colparamname.Add("@p_Empno")
+            colparamname.Add("@p_Lvtype")
+            colparamname.Add("@P_LvDate")
             ' Values go in the order employee, leave type, date. Only colParam reaches the
             ' procedure call, so this order must match the procedure's parameters. Add with no key
             ' appends, so items keep their insertion order.
-            colParam.Add(Empno, Nothing, Nothing, Nothing)
-            colParam.Add(Lvtype, Nothing, Nothing, Nothing)
-            colParam.Add(Lvdate, Nothing, Nothing, Nothing)
+            colParam.Add(Empno)
+            colParam.Add(Lvtype)
+            colParam.Add(Lvdate)
             DSobj = New DataSet
             DSobj = objTTDAComCon.FuncSPRtnDS(uniqueid, "Emp_sIndLvBalnDetl", colParam)
             ' Checking the table count first avoids an IndexOutOfRangeException on Tables(0) when
@@ -109,12 +109,12 @@ Public Class clsDAL_EmpLeave
             BlnRet = objTTDAComCon.FuncCreateConnection(Nothing, Nothing)
             colParam = New Collection
             colparamname = New Collection
-            colparamname.Add("@p_EmpNo", Nothing, Nothing, Nothing)
-            colparamname.Add("@p_Levtype", Nothing, Nothing, Nothing)
-            colparamname.Add("@p_TransDt", Nothing, Nothing, Nothing)
-            colParam.Add(Empno, Nothing, Nothing, Nothing)
-            colParam.Add(Lvtype, Nothing, Nothing, Nothing)
-            colParam.Add(Lvdate, Nothing, Nothing, Nothing)
+            colparamname.Add("@p_EmpNo")
+            colparamname.Add("@p_Levtype")
+            colparamname.Add("@p_TransDt")
+            colParam.Add(Empno)
+            colParam.Add(Lvtype)
+            colParam.Add(Lvdate)
             DSobj = New DataSet
             DSobj = objTTDAComCon.FuncSPRtnDS(uniqueid, "SAM_sChkCLLeave", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -146,12 +146,12 @@ Public Class clsDAL_EmpLeave
             BlnRet = objTTDAComCon.FuncCreateConnection(Nothing, Nothing)
             colParam = New Collection
             colparamname = New Collection
-            colparamname.Add("@p_EmpNo", Nothing, Nothing, Nothing)
-            colparamname.Add("@p_Levtype", Nothing, Nothing, Nothing)
-            colparamname.Add("@p_TransDt", Nothing, Nothing, Nothing)
-            colParam.Add(Empno, Nothing, Nothing, Nothing)
-            colParam.Add(Lvtype, Nothing, Nothing, Nothing)
-            colParam.Add(Lvdate, Nothing, Nothing, Nothing)
+            colparamname.Add("@p_EmpNo")
+            colparamname.Add("@p_Levtype")
+            colparamname.Add("@p_TransDt")
+            colParam.Add(Empno)
+            colParam.Add(Lvtype)
+            colParam.Add(Lvdate)
             DSobj = New DataSet
             DSobj = objTTDAComCon.FuncSPRtnDS(uniqueid, "SAM_sPLElgble", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -191,9 +191,9 @@ Public Class clsDAL_EmpLeave
         Try
             colParam = New Collection
             ' The procedure gets these values by position: employee, branch, leave ID.
-            colParam.Add(EmpNo, Nothing, Nothing, Nothing)
-            colParam.Add(BranchID, Nothing, Nothing, Nothing)
-            colParam.Add(LvID, Nothing, Nothing, Nothing)
+            colParam.Add(EmpNo)
+            colParam.Add(BranchID)
+            colParam.Add(LvID)
             DSobj = New DataSet
             DSobj = objTxn.FuncSPRtnDS(uniqueid, "SAM_sFetchLVDetl", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -218,10 +218,10 @@ Public Class clsDAL_EmpLeave
     ''' </summary>
     Public Function FuncCUS_sSelCheckSum(ByVal uniqueid As String, ByVal StrCheckSum As String, ByVal cusid As String) As String()
         Try
-            Dim StrLclRtns As String() = New String(2) {}
+            Dim StrLclRtns(2) As String
             colParam = New Collection
-            colParam.Add(StrCheckSum, Nothing, Nothing, Nothing)
-            colParam.Add(cusid, Nothing, Nothing, Nothing)
+            colParam.Add(StrCheckSum)
+            colParam.Add(cusid)
             DSobj = New DataSet
             DSobj = objTxn.FuncSPRtnDS(uniqueid, "CUS_sSelCheckSum", colParam)
             If DSobj.Tables.Count > 0 Then
@@ -281,7 +281,7 @@ Public Class clsDAL_EmpLeave
         Try
             DSobj = New DataSet
             colParam = New Collection
-            colParam.Add(strBrID, Nothing, Nothing, Nothing)
+            colParam.Add(strBrID)
             DSobj = objTxn.FuncSPRtnDS(struniqueid, "SAM_sCOMBranchName", colParam)
             ' Uses the same "-1"/"0" convention.
             If DSobj.Tables.Count <> 0 Then

@@ -243,8 +243,7 @@ Public Class clsDAL_FASExecution
     ''' Yr is added to the collection as an Integer, while the other methods pass strings.
     ''' </summary>
     Function FnCheckPayProc(ByVal uniqueid As String, ByVal Month As String, ByVal Yr As Integer) As String()
-        Dim StrLclRt As String()
-        StrLclRt = New String(2) {}
+        Dim StrLclRt(2) As String
         Try
             colParam = New Collection
             colParam.Add(Month)

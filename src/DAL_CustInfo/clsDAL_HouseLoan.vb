@@ -102,8 +102,7 @@ Public Class clsDAL_HouseLoan
     ''' Fetches one loan for one employee. Same slot rule: "-1" plus XML when found, "0" when not.
     ''' </summary>
     Function FnFetchHBLLoanDetl(ByVal uniqueid As String, ByVal EmpNo As String, ByVal LoanID As String) As String()
-        Dim StrLclRt As String()
-        StrLclRt = New String(2) {}
+        Dim StrLclRt(2) As String
         Try
             colParam = New Collection
             colParam.Add(EmpNo)
