@@ -12,7 +12,7 @@ Namespace DAL_CustInfo
 Public Class ClsDal_DivCalc
     Inherits MarshalByRefObject
 
-#Region "Variable Donation"
+#Region "Variable Declaration"
     Dim P_CnStr, P_strType As String
     Dim p_Result As Integer
     Private dataread As SqlDataReader

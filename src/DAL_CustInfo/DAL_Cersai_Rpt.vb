@@ -78,7 +78,7 @@ Namespace DAL_CustInfo
         ''' filepath is empty. StrLclRet is a class field, so each call sets only element 0.
         ''' </summary>
         Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal filename As String) As String()
-            Dim connstr As New OleDbConnection
+            Dim cnExcel As New OleDbConnection
             Try
                 If filepath <> "" Then
 
@@ -87,11 +87,10 @@ Namespace DAL_CustInfo
                     Dim strTemp As String
                     Dim cmdcheck As OleDbCommand
                     Dim dscheck As New DataSet
-                    Dim stractid As String
                     Dim strmnuid As String
                     Dim strdate As String
                     Dim uname As String
-                    Dim unameuser As String
+                    Dim struniqueid As String
                     Dim stuff As String
 
                     ' Parsing fills Coln and DS, and the user, menu and time values below are read
@@ -99,39 +98,39 @@ Namespace DAL_CustInfo
                     objXMLMsg.FuncGetXMLString(strXml, Coln, DS, strerrmsg)
                     strXml = objXMLMsg.FuncSetXMLString(Coln, DS, strerrmsg)
                     uname = objBnkSysGen.FnRtnEntColValue(Coln, "evUsrId")
-                    stractid = objBnkSysGen.FnRtnEntColValue(Coln, "evMnuId")
+                    strmnuid = objBnkSysGen.FnRtnEntColValue(Coln, "evMnuId")
                     strdate = objBnkSysGen.FnRtnEntColValue(Coln, "evDateTime")
                     ' The three values are joined with no separator, so "U1", "M2" and "T3" give
                     ' "U1M2T3". This string is passed to FuncCreateConnection with the connection
                     ' string.
-                    unameuser = uname & stractid & strdate
+                    struniqueid = uname & strmnuid & strdate
 
                     strConn = objBConfg.GetCnStr
-                    objDATxn.FuncCreateConnection(unameuser, strConn)
+                    objDATxn.FuncCreateConnection(struniqueid, strConn)
 
                     ' A flag of "1" opens the file with Jet as Excel 8.0 (.xls). Any other value
                     ' uses ACE as Excel 12.0 (.xlsx). Jet reads the first row as headers by
                     ' default, and ACE does so through HDR=Yes.
                     If flag = "1" Then
-                        connstr = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filepath & ";Extended Properties=""Excel 8.0;IMEX=2""")
+                        cnExcel = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filepath & ";Extended Properties=""Excel 8.0;IMEX=2""")
                     Else
-                        connstr = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & filepath & ";Extended Properties=""Excel 12.0;HDR=Yes;IMEX=2""")
+                        cnExcel = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & filepath & ";Extended Properties=""Excel 12.0;HDR=Yes;IMEX=2""")
 
                     End If
-                    connstr.Open()
+                    cnExcel.Open()
 
                     ' The bracketed names must match the header cells in Sheet1, or the query
                     ' fails.
                     strTemp = "Select [AcctID],[SecID],[PropID] from [Sheet1$] where  [AcctID] Is Not Null OR[SecID] Is Not Null OR[PropID] Is Not Null"
-                    cmdcheck = New OleDbCommand(strTemp, connstr)
+                    cmdcheck = New OleDbCommand(strTemp, cnExcel)
                     Dim dataread As DbDataReader = cmdcheck.ExecuteReader()
                     Try
-                        Dim strsql As String = ObjDb1.FuncGetConnString()
+                        Dim strDestConn As String = ObjDb1.FuncGetConnString()
 
                         ' Each mapping name must exist both in the reader's columns and in the
                         ' table, or WriteToServer throws. KeepIdentity writes source identity
                         ' values instead of letting the table generate them.
-                        Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(strsql, SqlBulkCopyOptions.KeepIdentity)
+                        Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(strDestConn, SqlBulkCopyOptions.KeepIdentity)
                             bulkCopy.ColumnMappings.Add("AcctID", "AcctID")
                             bulkCopy.ColumnMappings.Add("SecID", "SecID")
                             bulkCopy.ColumnMappings.Add("PropID", "PropID")
@@ -160,7 +159,7 @@ Namespace DAL_CustInfo
                     End Try
 
 
-                    connstr.Close()
+                    cnExcel.Close()
 
                     If (p_Result >= 1) Or (p_Result = -1) Then
                         StrLclRet(0) = "-1"
@@ -176,7 +175,7 @@ Namespace DAL_CustInfo
             Catch
                 Throw
             Finally
-                connstr.Close()
+                cnExcel.Close()
 
             End Try
         End Function

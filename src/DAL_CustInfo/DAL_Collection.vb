@@ -79,7 +79,7 @@ Namespace DAL_CustInfo
         ''' filepath is empty. StrLclRet is a class field, so each call sets only element 0.
         ''' </summary>
         Public Function FnInsertData(ByVal strXml As String, ByVal filepath As String, ByVal flag As String, ByVal filename As String) As String()
-            Dim connstr As New OleDbConnection
+            Dim cnExcel As New OleDbConnection
             Try
                 If filepath <> "" Then
 
@@ -88,11 +88,10 @@ Namespace DAL_CustInfo
                     Dim strTemp As String
                     Dim cmdcheck As OleDbCommand
                     Dim dscheck As New DataSet
-                    Dim stractid As String
                     Dim strmnuid As String
                     Dim strdate As String
                     Dim uname As String
-                    Dim unameuser As String
+                    Dim struniqueid As String
                     Dim stuff As String
 
                     ' Parsing fills Coln and DS, and the user, menu and time values below are read
@@ -100,38 +99,38 @@ Namespace DAL_CustInfo
                     objXMLMsg.FuncGetXMLString(strXml, Coln, DS, strerrmsg)
                     strXml = objXMLMsg.FuncSetXMLString(Coln, DS, strerrmsg)
                     uname = objBnkSysGen.FnRtnEntColValue(Coln, "evUsrId")
-                    stractid = objBnkSysGen.FnRtnEntColValue(Coln, "evMnuId")
+                    strmnuid = objBnkSysGen.FnRtnEntColValue(Coln, "evMnuId")
                     strdate = objBnkSysGen.FnRtnEntColValue(Coln, "evDateTime")
                     ' The three values are joined with no separator, so "U1", "M2" and "T3" give
                     ' "U1M2T3". This string is passed to FuncCreateConnection with the connection
                     ' string.
-                    unameuser = uname & stractid & strdate
+                    struniqueid = uname & strmnuid & strdate
 
                     strConn = objBConfg.GetCnStr
-                    objDATxn.FuncCreateConnection(unameuser, strConn)
+                    objDATxn.FuncCreateConnection(struniqueid, strConn)
 
                     ' A flag of "1" opens the file with Jet as Excel 8.0 (.xls). Any other value
                     ' uses ACE as Excel 12.0 (.xlsx). Both read the first row as column headers.
                     If flag = "1" Then
-                        connstr = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filepath & ";Extended Properties=""Excel 8.0;IMEX=2""")
+                        cnExcel = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filepath & ";Extended Properties=""Excel 8.0;IMEX=2""")
                     Else
-                        connstr = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & filepath & ";Extended Properties=""Excel 12.0;HDR=Yes;IMEX=2""")
+                        cnExcel = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & filepath & ";Extended Properties=""Excel 12.0;HDR=Yes;IMEX=2""")
 
                     End If
-                    connstr.Open()
+                    cnExcel.Open()
 
                     ' AcctID, FromDt, ToDt and Status must be header cells in Sheet1, or the query
                     ' fails.
                     strTemp = "SELECT *,[Status]   FROM [Sheet1$]  where   [AcctID] Is Not Null OR [FromDt] Is Not Null OR [ToDt] Is Not Null or [Status] Is Not Null"
-                    cmdcheck = New OleDbCommand(strTemp, connstr)
+                    cmdcheck = New OleDbCommand(strTemp, cnExcel)
                     Dim dataread As DbDataReader = cmdcheck.ExecuteReader()
                     Try
-                        Dim strsql As String = ObjDb1.FuncGetConnString()
+                        Dim strDestConn As String = ObjDb1.FuncGetConnString()
 
                         ' Only the four mapped columns are written, even though the reader returns
                         ' every sheet column. Each mapped name must exist in the reader and in
                         ' Lon_tCollDet, or WriteToServer throws.
-                        Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(strsql, SqlBulkCopyOptions.KeepIdentity)
+                        Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(strDestConn, SqlBulkCopyOptions.KeepIdentity)
                             bulkCopy.ColumnMappings.Add("AcctID", "AcctID")
                             bulkCopy.ColumnMappings.Add("FromDt", "FromDt")
                             bulkCopy.ColumnMappings.Add("ToDt", "ToDt")
@@ -161,7 +160,7 @@ Namespace DAL_CustInfo
                     End Try
 
 
-                    connstr.Close()
+                    cnExcel.Close()
 
                     ' Only -1 or a positive value gives "-1". Any other value gives "0".
                     If (p_Result >= 1) Or (p_Result = -1) Then
@@ -178,7 +177,7 @@ Namespace DAL_CustInfo
             Catch
                 Throw
             Finally
-                connstr.Close()
+                cnExcel.Close()
 
             End Try
         End Function

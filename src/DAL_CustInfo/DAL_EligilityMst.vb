@@ -11,8 +11,7 @@ Imports System.Data.Common
 
 Namespace DAL_CustInfo
 ''' <summary>
-''' Holds only connection setup and the screen schema property. The class name is spelled
-''' differently from the file name.
+''' Holds only connection setup and the screen schema property.
 ''' </summary>
 Public Class DAL_EligilityMst
 

@@ -68,15 +68,15 @@ Public Class DAL_Enquire
                 Dim dss As New DataSet
                 objXMLMsg.FuncGetXMLString(strXml, Coln, DS, strerrmsg, "")
                 strXml = objXMLMsg.FuncSetXMLString(Coln, DS, strerrmsg)
-                Dim strUserPeId, strMnuId, strDateTm As String
+                Dim strUserId, strMnuId, strDateTm As String
                 With objBnkSysGen
-                    strUserPeId = .FnRtnEntColValue(Coln, "evUsrId")
+                    strUserId = .FnRtnEntColValue(Coln, "evUsrId")
                     strMnuId = .FnRtnEntColValue(Coln, "evMnuId")
                     strDateTm = .FnRtnEntColValue(Coln, "evDateTime")
                 End With
                 ' The three values are joined with no separator, e.g. "U01" & "12" & "0930" gives
                 ' "U01120930". This id keys the connection created next.
-                Dim strUniqueId As String = strUserPeId & strMnuId & strDateTm
+                Dim strUniqueId As String = strUserId & strMnuId & strDateTm
                 strConn = objBConfg.GetCnStr
                 objDATxn.FuncCreateConnection(strUniqueId, strConn)
                 ' flag "1" uses the Jet 4.0 provider for the older Excel 8.0 format. Any other

@@ -86,7 +86,7 @@ Namespace DAL_CustInfo
                     Dim strQuery As String
                     Dim ds As New DataSet
                     Dim strFiledt As String
-                    Dim strLoan As String
+                    Dim strUniqueId As String
                     Dim strusr As String
                     Dim strScrid As String
                     colparam = New Collection
@@ -103,10 +103,10 @@ Namespace DAL_CustInfo
                     ' Joins user id, menu id and date-time with no separator. For example "U1",
                     ' "M7" and "T9" give "U1M7T9", which is passed along with the connection
                     ' string.
-                    strLoan = strusr & strScrid & strFiledt
+                    strUniqueId = strusr & strScrid & strFiledt
 
                     strConn = objBConfg.GetCnStr
-                    objDATxn.FuncCreateConnection(strLoan, strConn)
+                    objDATxn.FuncCreateConnection(strUniqueId, strConn)
 
                     If flag = "1" Then
                         ' Neither connection string sets HDR=No, so in both cases the first sheet

@@ -83,7 +83,7 @@ Namespace DAL_CustInfo
                     Dim strQuery As String
                     Dim ds As New DataSet
                     Dim strFiledt As String
-                    Dim strLoan As String
+                    Dim strUniqueId As String
                     Dim strusr As String
                     Dim strScrid As String
                     colparam = New Collection
@@ -98,10 +98,10 @@ Namespace DAL_CustInfo
                     ' Joins user id, menu id and date-time with no separator. For example "U1",
                     ' "M7" and "T9" give "U1M7T9", which is passed along with the connection
                     ' string.
-                    strLoan = strusr & strScrid & strFiledt
+                    strUniqueId = strusr & strScrid & strFiledt
 
                     strConn = objBConfg.GetCnStr
-                    objDATxn.FuncCreateConnection(strLoan, strConn)
+                    objDATxn.FuncCreateConnection(strUniqueId, strConn)
 
                     If flag = "1" Then
                         OleDbConnect = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filepath & ";Extended Properties=""Excel 8.0;IMEX=2""")

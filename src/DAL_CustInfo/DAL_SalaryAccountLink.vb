@@ -19,7 +19,7 @@ Public Class DAL_SalaryAccountLink
     Private strTName As String
     Dim StrErrMsg As String
     Dim XMLSchema As String
-    Dim ScrCaptnSchema As String
+    Dim XMLCaption As String
     Private StrRet(2), StrLclRet(2) As String
     Dim strUnqID As String, strUsrID As String, strMnuID As String
     Dim strScrID As String, strLogDt As String, strOPRTN As String
@@ -45,10 +45,10 @@ Public Class DAL_SalaryAccountLink
     End Property
     Public Property ScrXmlCaption() As String
         Set(ByVal value As String)
-            ScrCaptnSchema = value
+            XMLCaption = value
         End Set
         Get
-            ScrXmlCaption = ScrCaptnSchema
+            ScrXmlCaption = XMLCaption
         End Get
     End Property
     ''' <summary>

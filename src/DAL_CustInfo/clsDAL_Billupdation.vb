@@ -249,10 +249,9 @@ Public Class clsDAL_Billupdation
         Dim StrLclRet(2) As String
         Try
             With objseq
-                Dim strcusid, Strnext, seqno As String
+                Dim strcusid, Strnext As String
 
 
-                seqno = "" : strcusid = ""
                 strcusid = .GetCurrentValue(struniqueid, strPurpose)
                 ' An empty current value means the sequence has not been set up, so it is seeded
                 ' with these arguments first.

@@ -214,10 +214,9 @@ Public Class clsDAL_BrMaster
         Dim StrLclRet(2) As String
         Try
             With objseq
-                Dim strcusid, Strnext, seqno As String
+                Dim strcusid, Strnext As String
 
 
-                seqno = "" : strcusid = ""
                 strcusid = .GetCurrentValue(struniqueid, strPurpose)
                 ' An empty current value means the sequence is seeded with these arguments before
                 ' use.

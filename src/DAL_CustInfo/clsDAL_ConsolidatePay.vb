@@ -215,7 +215,7 @@ Namespace DAL_CustInfo
             Try
                 With objseq
                     Dim CurrNo As String
-                    Dim NrstNo As String
+                    Dim NextNo As String
                     CurrNo = .GetCurrentValue(struniqueid, strPurpose, "")
                     ' An empty current value means this sequence has no state yet. It is
                     ' initialised first so that GetNextValue has a base to work from.
@@ -225,7 +225,7 @@ Namespace DAL_CustInfo
                     End If
 
                     ' The next value is fetched on both paths, before the comparison.
-                    NrstNo = .GetNextValue(struniqueid, strPurpose, "")
+                    NextNo = .GetNextValue(struniqueid, strPurpose, "")
 
                     StrLclRet(0) = "-1"
                     ' When the caller's id equals the current value, that same value is written
@@ -239,7 +239,7 @@ Namespace DAL_CustInfo
 
                         ' Otherwise the fetched next value is stored, and slot 1 returns the
                         ' current value as read after storing it.
-                        .SetNextValue(struniqueid, NrstNo, strPurpose, "", "")
+                        .SetNextValue(struniqueid, NextNo, strPurpose, "", "")
                         StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")
 
                         Return StrLclRet

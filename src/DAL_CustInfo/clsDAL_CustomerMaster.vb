@@ -330,24 +330,24 @@ Public Class clsDAL_CustomerMaster
     ''' </summary>
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
         Dim StrLclRet(2) As String
-        Dim strLocalId, strRetValue As String
+        Dim strLocalId, strNextValue As String
         Try
             With objseq
                 strLocalId = .GetCurrentValue(struniqueid, strPurpose)
                 If strLocalId = "" Then
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
-                strRetValue = .GetNextValue(struniqueid, strPurpose)
+                strNextValue = .GetNextValue(struniqueid, strPurpose)
                 StrLclRet(0) = "-1"
                 ' If CusID equals the value read before GetNextValue, that earlier value is
-                ' written back instead of strRetValue. Otherwise the next value is stored, and the
+                ' written back instead of strNextValue. Otherwise the next value is stored, and the
                 ' resulting current value is returned in element 1 of StrLclRet.
                 If CusID = strLocalId Then
                     .SetNextValue(struniqueid, strLocalId, strPurpose)
                     StrLclRet(1) = strLocalId
                     Return StrLclRet
                 Else
-                    .SetNextValue(struniqueid, strRetValue, strPurpose)
+                    .SetNextValue(struniqueid, strNextValue, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
                 End If

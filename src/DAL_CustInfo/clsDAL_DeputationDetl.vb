@@ -14,7 +14,7 @@ Public Class clsDAL_DeputationDetl
     Dim P_strType As String
     Dim P_cnStr As String
 
-#Region "Variable Donation"
+#Region "Variable Declaration"
     Dim ObjTHEMEPROCBS As New clsTHEMEPROCBS
     'Connection Object Declaration
     Private cnSQL As New SqlConnection
@@ -234,25 +234,25 @@ Public Class clsDAL_DeputationDetl
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
         Dim StrLclRet(2) As String
         Try
-            Dim strCusID1, strCusId2 As String
+            Dim strCurValue, strNextValue As String
             With objseq
-                strCusID1 = .GetCurrentValue(struniqueid, strPurpose)
+                strCurValue = .GetCurrentValue(struniqueid, strPurpose)
                 ' An empty current value is taken to mean the sequence for this purpose has not
                 ' been set up, so it is initialized before advancing.
-                If strCusID1 = "" Then .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
+                If strCurValue = "" Then .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 ' The sequence is advanced before the comparison, so both the earlier value and
                 ' the advanced value are available to the branches below.
-                strCusId2 = .GetNextValue(struniqueid, strPurpose)
+                strNextValue = .GetNextValue(struniqueid, strPurpose)
                 StrLclRet(0) = "-1"
                 ' If the caller's ID equals the value read before the advance, that earlier value
                 ' is passed to SetNextValue. Otherwise the advanced value is passed, and the
                 ' current value is returned in element 1.
-                If CusID = strCusID1 Then
-                    .SetNextValue(struniqueid, strCusID1, strPurpose)
-                    StrLclRet(1) = strCusID1
+                If CusID = strCurValue Then
+                    .SetNextValue(struniqueid, strCurValue, strPurpose)
+                    StrLclRet(1) = strCurValue
                     Return StrLclRet
                 Else
-                    .SetNextValue(struniqueid, strCusId2, strPurpose)
+                    .SetNextValue(struniqueid, strNextValue, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
                 End If

@@ -11,7 +11,7 @@ Namespace DAL_CustInfo
 ''' </summary>
 Public Class clsDAL_DividendReceivedEntry
 
-#Region "Variable Donation"
+#Region "Variable Declaration"
     Dim P_strType As String
     Dim P_cnStr As String
     'xml class object declared
@@ -177,23 +177,23 @@ Public Class clsDAL_DividendReceivedEntry
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
         Dim StrLclRet(2) As String
         Try
-            Dim strCusID1, strCusId2 As String
+            Dim strCurValue, strNextValue As String
             With objseq
-                strCusID1 = .GetCurrentValue(struniqueid, strPurpose)
+                strCurValue = .GetCurrentValue(struniqueid, strPurpose)
                 ' An empty current value means the sequence for this purpose has not been set up
                 ' yet, so it is initialized first.
-                If strCusID1 = "" Then .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
-                strCusId2 = .GetNextValue(struniqueid, strPurpose)
+                If strCurValue = "" Then .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
+                strNextValue = .GetNextValue(struniqueid, strPurpose)
                 StrLclRet(0) = "-1"
                 ' The comparison uses the value read before GetNextValue. On a match that earlier
                 ' value is passed to SetNextValue. Otherwise the advanced value is passed, and the
                 ' current value is returned in element 1.
-                If CusID = strCusID1 Then
-                    .SetNextValue(struniqueid, strCusID1, strPurpose)
-                    StrLclRet(1) = strCusID1
+                If CusID = strCurValue Then
+                    .SetNextValue(struniqueid, strCurValue, strPurpose)
+                    StrLclRet(1) = strCurValue
                     Return StrLclRet
                 Else
-                    .SetNextValue(struniqueid, strCusId2, strPurpose)
+                    .SetNextValue(struniqueid, strNextValue, strPurpose)
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose)
                     Return StrLclRet
                 End If

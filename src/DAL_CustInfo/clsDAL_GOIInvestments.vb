@@ -153,22 +153,22 @@ Public Class clsDAL_GOIInvestments
         Dim StrLclRet(2) As String
         Try
             With objseq
-                Dim A As String
-                Dim B As String
-                A = .GetCurrentValue(struniqueid, strPurpose, "")
+                Dim Curval As String
+                Dim Nextval As String
+                Curval = .GetCurrentValue(struniqueid, strPurpose, "")
 
-                If A = "" Then
+                If Curval = "" Then
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
 
-                B = .GetNextValue(struniqueid, strPurpose, "")
+                Nextval = .GetNextValue(struniqueid, strPurpose, "")
                 StrLclRet(0) = "-1"
-                If CusID = A Then
-                    .SetNextValue(struniqueid, A, strPurpose, "", "")
-                    StrLclRet(1) = A
+                If CusID = Curval Then
+                    .SetNextValue(struniqueid, Curval, strPurpose, "", "")
+                    StrLclRet(1) = Curval
                     Return StrLclRet
                 Else
-                    .SetNextValue(struniqueid, B, strPurpose, "", "")
+                    .SetNextValue(struniqueid, Nextval, strPurpose, "", "")
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")
                     Return StrLclRet
                 End If

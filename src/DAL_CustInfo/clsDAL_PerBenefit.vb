@@ -202,7 +202,7 @@ Public Class clsDAL_PerBenefit
         End Try
     End Function
 #End Region
-#Region "[BRANCH Validation]"
+#Region "[Business Rule Validation]"
     Public Function FnCheckChildApprvl(ByVal struniqueid As String, ByVal strXML As String, ByVal AllowOverride As String, Optional ByVal ScrXmlCaption As String = "") As String()
         Try
 

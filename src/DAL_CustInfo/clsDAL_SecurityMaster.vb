@@ -153,22 +153,22 @@ Public Class clsDAL_SecurityMaster
         Dim StrLclRet(2) As String
         Try
             With objseq
-                Dim MandateIDAct As String = .GetCurrentValue(struniqueid, strPurpose, "")
+                Dim strCurValue As String = .GetCurrentValue(struniqueid, strPurpose, "")
                 ' An empty current value means this purpose has no sequence yet, so it is
                 ' initialized before a value is drawn.
-                If MandateIDAct = "" Then
+                If strCurValue = "" Then
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000", "", "", "", "", "", 0, 0)
                 End If
-                Dim MandateIDGen As String = .GetNextValue(struniqueid, strPurpose, "")
+                Dim strNextValue As String = .GetNextValue(struniqueid, strPurpose, "")
                 StrLclRet(0) = "-1"
                 ' When the caller already holds the current value, that value is passed to
                 ' SetNextValue instead of the newly drawn one.
-                If CusID = MandateIDAct Then
-                    .SetNextValue(struniqueid, MandateIDAct, strPurpose, "", "")
-                    StrLclRet(1) = MandateIDAct
+                If CusID = strCurValue Then
+                    .SetNextValue(struniqueid, strCurValue, strPurpose, "", "")
+                    StrLclRet(1) = strCurValue
                     Return StrLclRet
                 Else
-                    .SetNextValue(struniqueid, MandateIDGen, strPurpose, "", "")
+                    .SetNextValue(struniqueid, strNextValue, strPurpose, "", "")
                     ' Element 1 carries the current value read after the drawn value is set.
                     StrLclRet(1) = .GetCurrentValue(struniqueid, strPurpose, "")
                     Return StrLclRet

@@ -242,22 +242,22 @@ Public Class clsDAL_TransferDetl
     Public Function FuncGenCusIDChk(ByVal struniqueid As String, ByVal CusID As String, ByVal strPurpose As String) As String()
         Dim StrLclRet(2) As String
         Dim strNextSeq As String
-        Dim strNxtSeq As String
+        Dim strCurSeq As String
         Try
             With objseq
-                strNxtSeq = .GetCurrentValue(struniqueid, strPurpose, "")
+                strCurSeq = .GetCurrentValue(struniqueid, strPurpose, "")
                 ' An empty current value means no sequence exists for this purpose yet, so it is
                 ' created before any value is drawn.
-                If strNxtSeq = "" Then
+                If strCurSeq = "" Then
                     .InitializeSeqProperties(struniqueid, strPurpose, 1, 1, "100000")
                 End If
 
                 strNextSeq = .GetNextValue(struniqueid, strPurpose, "")
                 StrLclRet(0) = "-1"
                 ' CusID is compared with the value read before GetNextValue, not with strNextSeq.
-                If CusID = strNxtSeq Then
-                    .SetNextValue(struniqueid, strNxtSeq, strPurpose, "", "")
-                    StrLclRet(1) = strNxtSeq
+                If CusID = strCurSeq Then
+                    .SetNextValue(struniqueid, strCurSeq, strPurpose, "", "")
+                    StrLclRet(1) = strCurSeq
                     Return StrLclRet
                 Else
                     .SetNextValue(struniqueid, strNextSeq, strPurpose, "", "")
