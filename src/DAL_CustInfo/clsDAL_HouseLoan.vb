@@ -10,7 +10,7 @@ Imports WELNONOFRW.FRW.TTXMLMessage
 
 Namespace DAL_CustInfo
 ''' <summary>
-''' Data access for staff house-loan checks. It shares its helper methods and class-level state with
+''' Data access for staff house-loan checks. It has the same helper methods and class-level fields as
 ''' clsDAL_FASExecution.
 ''' </summary>
 Public Class clsDAL_HouseLoan
